@@ -37,6 +37,57 @@ End Enum
 
 
 
+''' <summary>
+''' Stored values of the settings' option groups (cSettings); the numbers are the stored codes.
+''' </summary>
+Public Enum enumYesNo
+    eNo = 0
+    eYes = 1
+End Enum
+
+Public Enum enumEmailsOrder
+    Ascending = 0
+    Descending = 1
+End Enum
+
+Public Enum enumEncryptedPdfPolicy
+    PromptPassword = 0
+    EmbedAsAttachment = 1
+    DiscardEncryptedContent = 2
+End Enum
+
+Public Enum enumEncryptionAlgorithm
+    RC4_40bit = 0
+    RC4_128bit = 1
+    AES_128bit = 2
+    AES_256bit = 3
+End Enum
+
+Public Enum enumOverwritePdfOutput
+    OverwritePdf = 0
+    RenameExistingFileAsBak = 1
+    KeepExistingFileAsIs = 2
+End Enum
+
+Public Enum enumPageNumberingPosition
+    TopLeft = 0
+    TopCenter = 1
+    TopRight = 2
+    BottomLeft = 3
+    BottomCenter = 4
+    BottomRight = 5
+End Enum
+
+Public Enum enumTitleCaptionLocation
+    Header = 0
+    Footer = 1
+End Enum
+
+Public Enum enTitleCaptionLocation
+    TopCenter = 0
+    BottomCenter = 1
+End Enum
+
 'Bates placement coordinates
 Public Enum enBatesPlacement
     ''' <summary>
@@ -70,3 +121,14 @@ Public blnInitializedPDFBates As Boolean
 Public blnInitializePDFSecurity As Boolean
 
 End Module
+
+Namespace PDFSolutions.Engine
+    ''' <summary>
+    ''' What to do when the output PDF exists; same stored codes as enumOverwritePdfOutput.
+    ''' </summary>
+    Public Enum enOverwritePdfOutput
+        Overwrite = 0
+        BackUp = 1
+        Count = 2
+    End Enum
+End Namespace

@@ -7,6 +7,8 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Security.Permissions
 Module mExportToWordApp
+    Public Const olMSG As Integer = 3
+    Public Const olHTML As Integer = 5
 
     'Converts email to .msg file and returns the saved file path
     Public Function SaveEmailToMsgFile(objItem As Object) As String
@@ -340,7 +342,7 @@ L1:
     ' Name              : AttachmentsToPDF
     ' Type              : Function
     ' Description       : converting email attachments to pdf file
-    Public Function AttachmentsToPDF(DestinationFile As String, strAttachmentsTempFolderPath As String, ByRef BackgroundWorker1 As System.ComponentModel.BackgroundWorker, ByRef e As ComponentModel.DoWorkEventArgs) As String
+    Public Function AttachmentsToPDF(DestinationFile As String, strAttachmentsTempFolderPath As String, ByRef BackgroundWorker1 As System.ComponentModel.BackgroundWorker, ByRef e As System.ComponentModel.DoWorkEventArgs) As String
         On Error GoTo L2
 
         ' Exit Function here returns Nothing.

@@ -7,6 +7,7 @@ Imports System.Globalization
 ''' If the handler returns, the function yields its type's default value: Nothing, 0 or False.
 ''' </summary>
 Public Module mFileHandling
+    Public Const HKEY_LOCAL_MACHINE As Microsoft.Win32.RegistryHive = Microsoft.Win32.RegistryHive.LocalMachine
     ''' <summary>
     ''' Carries the text, maximum and target bar for one progress update, plus the names of the PST
     ''' and e-mail it refers to.
@@ -288,12 +289,10 @@ LocalError:
     Public Function GetAppFolderPath() As String
 10:     On Error GoTo LocalError
 20:     Dim strCodeBase As String = System.Reflection.Assembly.GetExecutingAssembly.CodeBase
-        '''Replace "file:///" by nothing
-30:     strCodeBase = Replace(strCodeBase, "file:///", "")
-        '''Replace "/" by "\\"
-40:     strCodeBase = Replace(strCodeBase, "/", "\")
-        '''Get Folder path
-50:     strCodeBase = fncGetFolderPath(strCodeBase)
+        '''Turn the "file:///" URI into the local path of the exe
+30:     strCodeBase = New Uri(strCodeBase).LocalPath
+        '''Get Folder path, with its trailing separator
+50:     strCodeBase = IO.Path.GetDirectoryName(strCodeBase) & IO.Path.DirectorySeparatorChar
 60:     Return strCodeBase
 EndSub:
 70:     Exit Function

@@ -1,6 +1,17 @@
 Public Module mGlobal
     Public Const APP_CODE As String = "PTPC"
     ''' <summary>
+    ''' Page number position; same stored codes as enumPageNumberingPosition.
+    ''' </summary>
+    Public Enum enPageNumberLocation
+        TopLeft = 0
+        TopCenter = 1
+        TopRight = 2
+        BottomLeft = 3
+        BottomCenter = 4
+        BottomRight = 5
+    End Enum
+    ''' <summary>
     ''' The numeric values are the stored mode codes; None = 0 is the starting value of
     ''' intAttachmentType.
     ''' </summary>

@@ -351,7 +351,7 @@ PROC_ERR:
         ' it. On error the result is Nothing.
         strMonth = Month(dtDate)
         If Len(strMonth) = 1 Then strMonth = "0" & strMonth
-        strDay = Day(dtDate)
+        strDay = DateAndTime.Day(dtDate)
         If Len(strDay) = 1 Then strDay = "0" & strDay
         
         ' Return a String as the 24 hour limit of the US date does not format correctly against the
