@@ -7,6 +7,11 @@ Partial Public Class fMain
     Private Const CONST_NO_FILTER As String = "NO FILTER"
 
     ''' <summary>
+    ''' Store ID of the folder being listed; every listed email carries it as its Tag.
+    ''' </summary>
+    Private strListedStoreID As String = ""
+
+    ''' <summary>
     ''' Sets tips, title, version and page size, and shows the tree instead of its placeholder when
     ''' PSTs were handed over from simple mode before this form loaded.
     ''' </summary>
@@ -250,7 +255,7 @@ Err_Handler:
 220:    intTotalPages = Math.Ceiling(TotalEmails / PACKET_BATCH_SIZE)
 230:    intCurrentPage = 1
 240:    lvEmails.Tag = strPstFilePath
-250:    strTempSubFolder = GetPstFolderStoreIDFromTag(objNode.Tag)
+250:    strListedStoreID = GetPstFolderStoreIDFromTag(objNode.Tag)
 260:    SelectedEmailFolderPath = GetPstFolderPathFromTag(objNode.Tag)
 270:    lblFolderName.Text = objFolder.Name
 280:    lblActiveFolder.Text = "Folder: " & SelectedEmailFolderPath
@@ -288,7 +293,7 @@ Err_Handler:
 150:            intAttachments = objItem.Attachments.Count
 160:            lvItem = New ListViewItem(CStr(objItem.SenderName), IIf(intAttachments > 0, "mail_attach", "mail"))
 170:            lvItem.Name = objItem.EntryID
-180:            lvItem.Tag = strTempSubFolder
+180:            lvItem.Tag = strListedStoreID
 190:            lvItem.SubItems.Add(CStr(objItem.Subject))
 200:            lvItem.SubItems.Add(CStr(objItem.ReceivedTime))
 210:            lvItem.SubItems.Add(CStr(Math.Ceiling(objItem.Size / 1024)))
