@@ -188,9 +188,9 @@ L0:
 50:     Else
 
 80:         If VB.Right(strLicenseKey, 2) = "LE" Or VB.Right(strLicenseKey, 2) = "EL" Or VB.Right(strLicenseKey, 3) = "ELG" Or VB.Right(Trim(strLicenseKey), 2) = "DX" Then
-90:             strUrl = "https://www.vendor.example/dbscripts/RegisterProduct2.php?" & "App=PTPCEL" & "&Email=" & strRegisteredEmail & "&Key=" & strLicenseKey & "&Computer=" & ComputerName() & "&User=" & ComputerUserName() & "&IP=" & IPAddress() & "&Build=" & fncAppVersion
+90:             strUrl = ReadSettingFromRegistry("", "ActivationServerUrl", "https://www.vendor.example/dbscripts/RegisterProduct2.php") & "?" & "App=PTPCEL" & "&Email=" & strRegisteredEmail & "&Key=" & strLicenseKey & "&Computer=" & ComputerName() & "&User=" & ComputerUserName() & "&IP=" & IPAddress() & "&Build=" & fncAppVersion
 100:        Else
-110:            strUrl = "https://www.vendor.example/dbscripts/RegisterProduct2.php?" & "App=PTPCPRO" & "&Email=" & strRegisteredEmail & "&Key=" & strLicenseKey & "&Computer=" & ComputerName() & "&User=" & ComputerUserName() & "&IP=" & IPAddress() & "&Build=" & fncAppVersion
+110:            strUrl = ReadSettingFromRegistry("", "ActivationServerUrl", "https://www.vendor.example/dbscripts/RegisterProduct2.php") & "?" & "App=PTPCPRO" & "&Email=" & strRegisteredEmail & "&Key=" & strLicenseKey & "&Computer=" & ComputerName() & "&User=" & ComputerUserName() & "&IP=" & IPAddress() & "&Build=" & fncAppVersion
 120:        End If
 
 130:        On Error Resume Next

@@ -14,7 +14,7 @@ Partial Public Class fSettings
 	''' Nothing, after their check boxes are set. This applies the dependent enabled states even
 	''' when the saved value matches the designer default and no change event fires.
 	''' </summary>
-	Private Sub fSettings_Load(sender As System.Object, e As System.EventArgs)
+	Private Sub fSettings_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 10:		On Error GoTo L0
 20:		If objGlobalSettings.intEmailsListingInFolderView = 0 Then
 30:			optAscending.Checked = True
