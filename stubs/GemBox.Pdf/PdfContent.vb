@@ -1,6 +1,6 @@
 ' Stand-in for GemBox.Pdf.Content (formatted text, images, colours and geometry drawn on a page),
 ' handed on to PDFsharp's XGraphics: text with XFont/XSolidBrush (opacity as alpha), images with
-' XImage (group opacity through a zero-size fill that sets the ExtGState first). Drawing is
+' XImage written as image XObjects with raw operators under an ExtGState for the group opacity. Drawing is
 ' recorded per page and rendered at save or clone, so later changes of a reused text object or of
 ' a group's opacity reach the drawing as the caller meant them. Fonts come from
 ' StubSupport.DejaVuFontResolver. FromRgb also takes 0-255 components (divided by 255).
@@ -266,7 +266,8 @@ Namespace GemBox.Pdf.Content
             Dim lines = BlockLines().Select(Function(l) Tuple.Create(l.ToList(), LineHeight(l))).ToList()
             Dim hBlock = Height
             Dim col = Color.ToXColor(Opacity)
-            page.Ops.Add(Sub(gfx)
+            page.Ops.Add(Sub(p)
+                             Using gfx = XGraphics.FromPdfPage(p, XGraphicsPdfPageOptions.Append)
                              Dim w = PdfMatrix.Multiply(PdfMatrix.Multiply(New PdfMatrix(1, 0, 0, -1, 0, hBlock), transform), New PdfMatrix(1, 0, 0, -1, 0, gfx.PageSize.Height))
                              gfx.MultiplyTransform(New XMatrix(w.M11, w.M12, w.M21, w.M22, w.OffsetX, w.OffsetY))
                              Dim brush As New XSolidBrush(col)
@@ -279,6 +280,7 @@ Namespace GemBox.Pdf.Content
                                  Next
                                  y += l.Item2
                              Next
+                             End Using
                          End Sub)
         End Sub
 
@@ -291,6 +293,20 @@ Namespace GemBox.Pdf.Content
     ''' </summary>
     Public Class PdfImage
         Friend Image As XImage
+
+        Private ReadOnly _dicImages As New Dictionary(Of PdfSharp.Pdf.PdfDocument, PdfSharp.Pdf.Advanced.PdfImage)
+
+        ''' <summary>
+        ''' The image XObject of this image in the document, made once.
+        ''' </summary>
+        Friend Function ForDocument(doc As PdfSharp.Pdf.PdfDocument) As PdfSharp.Pdf.Advanced.PdfImage
+            If Not _dicImages.ContainsKey(doc) Then
+                Dim img As New PdfSharp.Pdf.Advanced.PdfImage(doc, Image)
+                If img.Reference Is Nothing Then doc.Internals.AddObject(img)
+                _dicImages(doc) = img
+            End If
+            Return _dicImages(doc)
+        End Function
 
         Public Shared Function Load(path As String) As PdfImage
             Return New PdfImage() With {.Image = XImage.FromFile(path)}
@@ -328,13 +344,22 @@ Namespace GemBox.Pdf.Content
             Images.Add(Tuple.Create(image, origin))
         End Sub
 
-        Friend Sub Render(gfx As XGraphics)
-            Dim dblOpacity = Format.Fill.Opacity
-            If dblOpacity < 1 Then gfx.DrawRectangle(New XSolidBrush(XColor.FromArgb(CInt(Math.Max(0, dblOpacity) * 255), 0, 0, 0)), 0, 0, 0, 0)
+        ''' <summary>
+        ''' Writes "q /GS gs w 0 0 h x y cm /Im Do Q" per image: XGraphics resets the fill alpha before
+        ''' an image, so the group opacity goes in as its own ExtGState.
+        ''' </summary>
+        Friend Sub Render(page As PdfSharp.Pdf.PdfPage)
+            Dim doc = page.Owner
+            Dim objGS As New PdfSharp.Pdf.Advanced.PdfExtGState(doc) With {.NonStrokeAlpha = Math.Max(0, Math.Min(1, Format.Fill.Opacity))}
+            doc.Internals.AddObject(objGS)
+            Dim sb As New Text.StringBuilder("q /" & page.Resources.AddExtGState(objGS).TrimStart("/"c) & " gs" & vbLf)
             For Each t In Images
                 Dim sz = t.Item1.Size
-                gfx.DrawImage(t.Item1.Image, t.Item2.X, gfx.PageSize.Height - (t.Item2.Y + sz.Height), sz.Width, sz.Height)
+                sb.AppendFormat(Globalization.CultureInfo.InvariantCulture, "q {0} 0 0 {1} {2} {3} cm /{4} Do Q" & vbLf,
+                                sz.Width, sz.Height, t.Item2.X, t.Item2.Y, page.Resources.AddImage(t.Item1.ForDocument(doc)).TrimStart("/"c))
             Next
+            sb.Append("Q" & vbLf)
+            page.Contents.AppendContent().CreateStream(Text.Encoding.ASCII.GetBytes(sb.ToString()))
         End Sub
     End Class
 

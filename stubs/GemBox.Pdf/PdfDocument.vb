@@ -425,7 +425,7 @@ Namespace GemBox.Pdf
     Public Class PdfPage
         Friend ReadOnly Owner As PdfDocument
         Friend ReadOnly Page As PS.PdfPage
-        Friend ReadOnly Ops As New List(Of Action(Of XGraphics))
+        Friend ReadOnly Ops As New List(Of Action(Of PS.PdfPage))
 
         Friend Sub New(owner As PdfDocument, page As PS.PdfPage)
             Me.Owner = owner
@@ -491,13 +491,9 @@ Namespace GemBox.Pdf
             If Ops.Count = 0 Then Exit Sub
             Page.Contents.PrependContent().CreateStream(Text.Encoding.ASCII.GetBytes("q" & vbLf))
             Page.Contents.AppendContent().CreateStream(Text.Encoding.ASCII.GetBytes("Q" & vbLf))
-            Using gfx = XGraphics.FromPdfPage(Page, XGraphicsPdfPageOptions.Append)
-                For Each op In Ops
-                    gfx.Save()
-                    op(gfx)
-                    gfx.Restore()
-                Next
-            End Using
+            For Each op In Ops
+                op(Page)
+            Next
             Ops.Clear()
         End Sub
     End Class
