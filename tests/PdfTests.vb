@@ -39,10 +39,17 @@ Public Class PdfTests
     Private Function MakeEncryptedPdf(strName As String, strPassword As String) As String
         Dim strFile = MakePdf(strName)
         PDFSecurity = New cSecurity With {.blnOpenPassword = True, .strOpenPassword = strPassword}
-        AddPageNumberAndFooterCaption(strFile)
+        Stamp(strFile)
         PDFSecurity = New cSecurity
         Return strFile
     End Function
+
+    ''' <summary>
+    ''' Stamps as the program does after a conversion; any window (an error report) fails the test.
+    ''' </summary>
+    Private Shared Sub Stamp(strFile As String)
+        Assert.Empty(RunWithForms(Sub() AddPageNumberAndFooterCaption(strFile), Sub(f) f.Close(), 30))
+    End Sub
 
     Private Shared Function Tool(strExe As String, strArgs As String) As String
         Dim p = Process.Start(New ProcessStartInfo(strExe, strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
@@ -83,7 +90,7 @@ Public Class PdfTests
         For intLoc = 0 To 5
             Dim strFile = MakePdf("p" & intLoc & ".pdf", 2)
             objGlobalSettings.intPageNumberLocation = intLoc
-            AddPageNumberAndFooterCaption(strFile)
+            Stamp(strFile)
             Dim w = Words(strFile).Where(Function(x) x.Item1 = "Page").ToList()
             Assert.Equal(2, w.Count)
             Assert.Equal(intLoc < 3, w(0).Item3 < 100)
@@ -99,7 +106,7 @@ Public Class PdfTests
         For intLoc = 0 To 1
             Dim strFile = MakePdf("c" & intLoc & ".pdf")
             objGlobalSettings.intTitleCaptionLocation = intLoc
-            AddPageNumberAndFooterCaption(strFile)
+            Stamp(strFile)
             Dim w = Words(strFile).Single(Function(x) x.Item1 = "Caption")
             Assert.Equal(intLoc = 0, w.Item3 < 100)
         Next
@@ -110,12 +117,13 @@ Public Class PdfTests
         PDFWatermark = New cWatermark With {.WatermarkType = enWatermarkType.Text, .watermarkText = {"DRAFT", "COPY"}, .FontName = "Arial",
             .blnBold = True, .blnItalics = True, .intFontColor = 10, .watermarkFontSize = 40, .watermarkRotation = -45, .watermarkFontOpacity = 30}
         Dim strFile = MakePdf("w.pdf")
-        AddPageNumberAndFooterCaption(strFile)
+        Stamp(strFile)
         Assert.Contains("DRAFTCOPY", Tool("pdftotext", "-raw """ & strFile & """ -").Replace(vbLf, ""))
         Dim doc = PdfReader.Open(strFile, PdfDocumentOpenMode.Import)
         Dim strContent = Text.Encoding.ASCII.GetString(doc.Pages(0).Contents.CreateSingleContent().Stream.UnfilteredValue)
         ' -45 degrees, scaled to fill the page: [s -s s s x y] with s > 1.
         Assert.Matches("\n([2-9][\d.]*) -\1 \1 \1 [\d.]+ [\d.]+ cm\n", strContent)
+        Assert.Contains("1 0 0 rg", strContent)
     End Sub
 
     <Fact>
@@ -126,8 +134,9 @@ Public Class PdfTests
         End Using
         PDFWatermark = New cWatermark With {.WatermarkType = enWatermarkType.Image, .WatermarkImagePath = strImage, .watermarkFontOpacity = 40}
         Dim strFile = MakePdf("i.pdf", 2)
-        AddPageNumberAndFooterCaption(strFile)
+        Stamp(strFile)
         Assert.Equal(2, Regex.Matches(Tool("pdfimages", "-list """ & strFile & """"), " image +100 +50 ").Count)
+        Assert.Contains("/ca 0.4", File.ReadAllText(strFile))
     End Sub
 
     <Fact>
@@ -137,8 +146,8 @@ Public Class PdfTests
             .batesFontSize = 9, .batesPlacement = enBatesPlacement.BottomRight, .FontName = "Courier"}
         Dim strFirst = MakePdf("b1.pdf", 2)
         Dim strSecond = MakePdf("b2.pdf")
-        AddPageNumberAndFooterCaption(strFirst)
-        AddPageNumberAndFooterCaption(strSecond)
+        Stamp(strFirst)
+        Stamp(strSecond)
         Dim w = Words(strFirst)
         Assert.Equal({"AB0007X", "AB0008X"}, w.Where(Function(x) x.Item1.StartsWith("AB")).Select(Function(x) x.Item1).ToArray())
         Assert.True(w.First(Function(x) x.Item1 = "AB0007X").Item2 > 400)
@@ -153,7 +162,7 @@ Public Class PdfTests
         objGlobalSettings.intApplyAdvancedEncryptionSettings = 1
         objGlobalSettings.intEncryptionAlgorithm = 1
         Dim strFile = MakePdf("s.pdf")
-        AddPageNumberAndFooterCaption(strFile)
+        Stamp(strFile)
         Assert.Contains("Incorrect password", Tool("pdfinfo", """" & strFile & """"))
         Dim strInfo = Tool("pdfinfo", "-upw open1 """ & strFile & """")
         Assert.Contains("print:yes copy:no change:no addNotes:no", strInfo)
