@@ -38,15 +38,22 @@ Namespace GemBox.Email
 
     Public Class Attachment
         Friend Sub New(ByVal strFileName As String, ByVal enDisposition As Mime.ContentDispositionType, ByVal bytData As Byte(), ByVal strContentId As String, ByVal strMediaType As String)
-            FileName = strFileName
+            FileName = If(String.IsNullOrEmpty(strFileName), "Untitled Attachment", strFileName)
             DispositionType = enDisposition
-            Data = bytData
+            bytContent = bytData
             ContentId = strContentId
             MediaType = strMediaType
         End Sub
         Public ReadOnly Property FileName As String
         Public ReadOnly Property DispositionType As Mime.ContentDispositionType
-        Friend ReadOnly Property Data As Byte()
+        Friend ReadOnly bytContent As Byte()
+
+        ''' <summary>The attachment's bytes, as a new stream at each call.</summary>
+        Public ReadOnly Property Data As IO.Stream
+            Get
+                Return New IO.MemoryStream(If(bytContent, New Byte() {}), False)
+            End Get
+        End Property
         Friend ReadOnly Property ContentId As String
         Friend ReadOnly Property MediaType As String
     End Class
@@ -145,9 +152,9 @@ Namespace GemBox.Email
         Public Function GetEmbeddedBodyHtml() As String
             Dim strHtml = BodyHtml
             For Each objAtt In Attachments
-                If String.IsNullOrEmpty(objAtt.ContentId) OrElse objAtt.Data Is Nothing Then Continue For
+                If String.IsNullOrEmpty(objAtt.ContentId) OrElse objAtt.bytContent Is Nothing Then Continue For
                 Dim strType = If(String.IsNullOrEmpty(objAtt.MediaType), "application/octet-stream", objAtt.MediaType)
-                strHtml = Text.RegularExpressions.Regex.Replace(strHtml, "cid:" & Text.RegularExpressions.Regex.Escape(objAtt.ContentId.Trim("<"c, ">"c)), "data:" & strType & ";base64," & Convert.ToBase64String(objAtt.Data), Text.RegularExpressions.RegexOptions.IgnoreCase)
+                strHtml = Text.RegularExpressions.Regex.Replace(strHtml, "cid:" & Text.RegularExpressions.Regex.Escape(objAtt.ContentId.Trim("<"c, ">"c)), "data:" & strType & ";base64," & Convert.ToBase64String(objAtt.bytContent), Text.RegularExpressions.RegexOptions.IgnoreCase)
             Next
             Return strHtml
         End Function
