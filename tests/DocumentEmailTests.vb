@@ -1,0 +1,159 @@
+Imports Footprint.Pst2Pdf
+Imports PdfSharp.Pdf.IO
+Imports W = DocumentFormat.OpenXml.Wordprocessing
+
+''' <summary>
+''' Documents through the program's dispatch (ConvertFileToPdf, GemBoxDocumentToPdf) and emails through
+''' its header and body builders (mGemBoxEmail), on the GemBox.Document and GemBox.Email stand-ins.
+''' </summary>
+Public Class DocumentEmailTests
+    Implements IDisposable
+    Private ReadOnly strDir As String = Path.Combine(Path.GetTempPath(), "doctests_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(strDir)
+        objGlobalSettings = New cSettings With {.IncludeCC = 1, .IncludeBCC = 1, .intPrintFileNameInHeader = 1}
+        selectedOverwritePageSetup = 1
+        selectedPaperSize = 1
+        selectedPaperOrientation = 1
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        selectedOverwritePageSetup = 0
+        selectedPaperSize = 0
+        selectedPaperOrientation = 0
+    End Sub
+
+    Private Function InDir(strName As String) As String
+        Return Path.Combine(strDir, strName)
+    End Function
+
+    ''' <summary>Content streams of all pages as 8-bit text, glyph-id strings read back through the fonts' ToUnicode maps.</summary>
+    Private Shared Function PdfText(strPdf As String) As String
+        Dim objPdf = PdfReader.Open(strPdf, PdfDocumentOpenMode.Import)
+        Dim objEnc = Text.Encoding.GetEncoding(1252)
+        Dim dicMap As New Dictionary(Of String, String)
+        For Each objDict In objPdf.Internals.GetAllObjects().OfType(Of PdfSharp.Pdf.PdfDictionary)().Where(Function(d) d.Stream IsNot Nothing)
+            For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(objEnc.GetString(objDict.Stream.UnfilteredValue), "<(\w{4})><\w{4}><(\w{4})>")
+                dicMap(m.Groups(1).Value) = ChrW(Convert.ToInt32(m.Groups(2).Value, 16))
+            Next
+        Next
+        Dim strContent = String.Join("", objPdf.Pages.Cast(Of PdfSharp.Pdf.PdfPage).Select(Function(p) objEnc.GetString(p.Contents.CreateSingleContent().Stream.UnfilteredValue)))
+        Return Text.RegularExpressions.Regex.Replace(strContent, "<((?:\w{4})+)>", Function(m) String.Concat(Enumerable.Range(0, m.Groups(1).Length \ 4).Select(Function(i) If(dicMap.ContainsKey(m.Groups(1).Value.Substring(i * 4, 4)), dicMap(m.Groups(1).Value.Substring(i * 4, 4)), "?"))))
+    End Function
+
+    Private Sub MakeDocx(strPath As String)
+        Using wd = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Create(strPath, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            wd.AddMainDocumentPart().Document = New W.Document(New W.Body(New W.Paragraph(New W.Run(New W.Text("Marker docx"))),
+                New W.Table(New W.TableRow(New W.TableCell(New W.Paragraph(New W.Run(New W.Text("CellOne")))), New W.TableCell(New W.Paragraph(New W.Run(New W.Text("CellTwo"))))))))
+        End Using
+    End Sub
+
+    ''' <summary>Each document type becomes a Letter landscape PDF (the page setup override) with its text and the file name in the header.</summary>
+    <Theory>
+    <InlineData("Report.docx")>
+    <InlineData("Report.rtf")>
+    <InlineData("Report.txt")>
+    <InlineData("Report.html")>
+    Public Sub DocumentBecomesPdfWithPageSetupAndFileNameHeader(strName As String)
+        Dim strSource = InDir(strName)
+        Select Case Path.GetExtension(strName)
+            Case ".docx" : MakeDocx(strSource)
+            Case ".rtf" : File.WriteAllText(strSource, "{\rtf1\ansi{\fonttbl\f0 Arial;}\f0 Marker {\b rtf}\par}")
+            Case ".txt" : File.WriteAllText(strSource, "Marker txt" & vbLf & "second line")
+            Case ".html" : File.WriteAllText(strSource, "<html><body><h1>Marker html</h1></body></html>")
+        End Select
+
+        Dim strPdf = ConvertFileToPdf(strSource, InDir(strName & ".pdf"))
+
+        Assert.Equal(InDir(strName & ".pdf"), strPdf)
+        Dim objPage = PdfReader.Open(strPdf, PdfDocumentOpenMode.Import).Pages(0)
+        Assert.Equal({792, 612}, {CInt(objPage.Width.Point), CInt(objPage.Height.Point)})
+        Dim strText = PdfText(strPdf)
+        Assert.Contains("Marker", strText)
+        Assert.Contains(LCase(strName), strText)
+        If strName.EndsWith("docx") Then Assert.Contains("CellTwo", strText)
+    End Sub
+
+    ''' <summary>A picture wider than the page is shrunk to the width inside the 60-point margins.</summary>
+    <Fact>
+    Public Sub HtmlPictureIsShrunkToFitTheMargins()
+        Using objBitmap As New Drawing.Bitmap(2000, 100)
+            objBitmap.Save(InDir("wide.png"), Drawing.Imaging.ImageFormat.Png)
+        End Using
+        File.WriteAllText(InDir("pic.html"), "<img src=""wide.png"">")
+
+        Dim strPdf = GemBoxDocumentToPdf(InDir("pic.html"), InDir("pic.pdf"))
+
+        Dim objMatch = Text.RegularExpressions.Regex.Match(PdfText(strPdf), "([\d.]+) 0 0 ([\d.]+) [\d.-]+ [\d.-]+ cm\s*/I")
+        Assert.True(objMatch.Success)
+        Assert.InRange(Double.Parse(objMatch.Groups(1).Value, Globalization.CultureInfo.InvariantCulture), 600, 792 - 120)
+    End Sub
+
+    ''' <summary>An unknown extension is tried as DOCX, then recognised by its content.</summary>
+    <Fact>
+    Public Sub UnknownExtensionIsReadByItsContent()
+        File.WriteAllText(InDir("note.xyz"), "{\rtf1\ansi Marker xyz\par}")
+
+        Dim strPdf = GemBoxDocumentToPdf(InDir("note.xyz"), InDir("note.pdf"))
+
+        Assert.Contains("Marker", PdfText(strPdf))
+    End Sub
+
+    ''' <summary>A .msg gives the header table (From, To, CC, subject, attachment names) and its HTML body.</summary>
+    <Fact>
+    Public Sub MsgLoadsHeadersBodyAndAttachments()
+        File.WriteAllText(InDir("notes.txt"), "attached")
+        Using objMsg As New MsgKit.Email(New MsgKit.Sender("alice@example.com", "Alice"), "Quarterly")
+            objMsg.Recipients.AddTo("bob@example.com", "Bob")
+            objMsg.Recipients.AddCc("carol@example.com", "Carol")
+            objMsg.BodyHtml = "<p>Bodytext here</p>"
+            objMsg.Attachments.Add(InDir("notes.txt"))
+            objMsg.Save(InDir("mail.msg"))
+        End Using
+        Dim objMessage = GemBox.Email.MailMessage.Load(InDir("mail.msg"))
+        Dim objDocument As New GemBox.Document.DocumentModel
+
+        LoadHeaders(objMessage, objDocument)
+        LoadBody(objMessage, objDocument, "mail.msg")
+        objDocument.Save(InDir("mail.pdf"), New GemBox.Document.PdfSaveOptions)
+
+        Dim strText = PdfText(InDir("mail.pdf"))
+        For Each strPart In {"Alice", "alice@example.com", "Bob", "CC:", "Carol", "Quarterly", "notes.txt", "Bodytext"}
+            Assert.Contains(strPart, strText)
+        Next
+    End Sub
+
+    ''' <summary>An inline (cid:) image of an .eml is drawn in the body and not listed as an attachment.</summary>
+    <Fact>
+    Public Sub EmlInlineImageIsEmbeddedAndNotListed()
+        Dim strPng As String
+        Using objBitmap As New Drawing.Bitmap(50, 50), ms As New MemoryStream
+            objBitmap.Save(ms, Drawing.Imaging.ImageFormat.Png)
+            strPng = Convert.ToBase64String(ms.ToArray())
+        End Using
+        File.WriteAllText(InDir("mail.eml"), "From: Dan <dan@example.com>" & vbCrLf & "Subject: Pics" & vbCrLf & "MIME-Version: 1.0" & vbCrLf &
+            "Content-Type: multipart/related; boundary=XX" & vbCrLf & vbCrLf & "--XX" & vbCrLf & "Content-Type: text/html" & vbCrLf & vbCrLf &
+            "<p>Body</p><img src=""cid:pic1"">" & vbCrLf & "--XX" & vbCrLf & "Content-Type: image/png; name=logo.png" & vbCrLf & "Content-ID: <pic1>" & vbCrLf &
+            "Content-Disposition: inline; filename=logo.png" & vbCrLf & "Content-Transfer-Encoding: base64" & vbCrLf & vbCrLf & strPng & vbCrLf & "--XX--" & vbCrLf)
+        Dim objMessage = GemBox.Email.MailMessage.Load(InDir("mail.eml"))
+        Dim objDocument As New GemBox.Document.DocumentModel
+
+        LoadHeaders(objMessage, objDocument)
+        LoadBody(objMessage, objDocument, "mail.eml")
+        objDocument.Save(InDir("mail.pdf"), New GemBox.Document.PdfSaveOptions)
+
+        Dim strText = PdfText(InDir("mail.pdf"))
+        Assert.Matches("/I\d+ Do", strText)
+        Assert.DoesNotContain("logo.png", strText)
+    End Sub
+
+    ''' <summary>Files that are not emails (text without message headers, a missing file) are not taken for .eml.</summary>
+    <Fact>
+    Public Sub NonEmailFileIsNotEml()
+        File.WriteAllText(InDir("plain"), "just some words" & vbCrLf & "Key: value" & vbCrLf)
+
+        Assert.False(IsEmlFileUsingGemboxLib(InDir("plain")))
+        Assert.False(IsEmlFileUsingGemboxLib(InDir("missing")))
+    End Sub
+End Class
