@@ -9,8 +9,9 @@ Namespace StubSupport
     Public NotInheritable Class PlainTextPdf
 
         ''' <summary>
-        ''' The file's text: decoded as text when it has no NUL byte, otherwise the runs of at least
-        ''' four printable characters, one a line (like the strings tool).
+        ''' The file's text: decoded as text when it has no NUL byte; the paragraphs of content.xml
+        ''' for an OpenDocument package; otherwise the runs of at least four printable characters,
+        ''' single-byte or UTF-16, one a line (like the strings tool).
         ''' </summary>
         Public Shared Function ReadText(ByVal path As String) As String
             Dim bytes = File.ReadAllBytes(path)
@@ -19,16 +20,29 @@ Namespace StubSupport
                     Return r.ReadToEnd()
                 End Using
             End If
-            Dim sb As New System.Text.StringBuilder, run As New System.Text.StringBuilder
-            For Each b In bytes
-                If b >= 32 AndAlso b < 127 Then
-                    run.Append(ChrW(b))
-                Else
-                    If run.Length >= 4 Then sb.AppendLine(run.ToString())
-                    run.Clear()
-                End If
+            If bytes.Length > 4 AndAlso bytes(0) = &H50 AndAlso bytes(1) = &H4B Then
+                Try
+                    Using zip As New System.IO.Compression.ZipArchive(New MemoryStream(bytes)), s = zip.GetEntry("content.xml").Open()
+                        Dim xml As New Xml.XmlDocument
+                        xml.Load(s)
+                        Return String.Join(vbLf, xml.GetElementsByTagName("text:p").Cast(Of Xml.XmlNode)().Select(Function(n) n.InnerText))
+                    End Using
+                Catch ex As Exception
+                End Try
+            End If
+            Dim sb As New System.Text.StringBuilder
+            For Each stride In {1, 2}
+                Dim run As New System.Text.StringBuilder
+                For i = 0 To bytes.Length - stride Step stride
+                    If bytes(i) >= 32 AndAlso bytes(i) < 127 AndAlso (stride = 1 OrElse bytes(i + 1) = 0) Then
+                        run.Append(ChrW(bytes(i)))
+                    Else
+                        If run.Length >= 4 Then sb.AppendLine(run.ToString())
+                        run.Clear()
+                    End If
+                Next
+                If run.Length >= 4 Then sb.AppendLine(run.ToString())
             Next
-            If run.Length >= 4 Then sb.AppendLine(run.ToString())
             Return sb.ToString()
         End Function
 
