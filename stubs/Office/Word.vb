@@ -20,7 +20,8 @@ Namespace Microsoft.Office.Interop.Word
 
     Public Class Documents
         Public Function Open(ByVal FileName As String, Optional ByVal ConfirmConversions As Object = Nothing) As Document
-            Throw New NotImplementedException()
+            If Not System.IO.File.Exists(FileName) Then Throw New System.IO.FileNotFoundException(FileName)
+            Return New Document(FileName)
         End Function
     End Class
 
@@ -48,15 +49,40 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Document
-        Public ReadOnly Property Sections As New List(Of Section)
+        Public ReadOnly Property Sections As New List(Of Section) From {New Section}
         Public Property Saved As Boolean
+        Private ReadOnly Path As String
 
+        Private Shared ReadOnly DocumentTypes As String() = {".docx", ".docm", ".dotx", ".dotm", ".doc", ".dot", ".odt", ".rtf", ".htm", ".html", ".mht", ".mhtml", ".txt", ".log", ".xml"}
+
+        Friend Sub New(ByVal path As String)
+            Me.Path = path
+        End Sub
+
+        ''' <summary>
+        ''' Format 17 is PDF, the only one written. Landscape is kept from the first section.
+        ''' </summary>
         Public Sub ExportAsFixedFormat(ByVal OutputFileName As String, ByVal ExportFormat As Integer, Optional ByVal OpenAfterExport As Object = Nothing, Optional ByVal OptimizeFor As Object = Nothing, Optional ByVal Range As Object = Nothing, Optional ByVal From As Object = Nothing, Optional ByVal [To] As Object = Nothing, Optional ByVal Item As Object = Nothing, Optional ByVal IncludeDocProps As Object = Nothing, Optional ByVal KeepIRM As Object = Nothing, Optional ByVal CreateBookmarks As Object = Nothing, Optional ByVal DocStructureTags As Object = Nothing, Optional ByVal BitmapMissingFonts As Object = Nothing, Optional ByVal UseISO19005_1 As Object = Nothing)
-            Throw New NotImplementedException()
+            If ExportFormat <> 17 Then Throw New NotSupportedException("Only PDF is written")
+            Dim landscape = Sections(0).PageSetup.Orientation = 1
+            If DocumentTypes.Contains(System.IO.Path.GetExtension(Path).ToLowerInvariant()) Then
+                Try
+                    Dim doc = GemBox.Document.DocumentModel.Load(Path)
+                    If landscape Then
+                        For Each sec As GemBox.Document.Section In doc.Sections
+                            sec.PageSetup.Orientation = GemBox.Document.Orientation.Landscape
+                        Next
+                    End If
+                    doc.Save(OutputFileName, New GemBox.Document.PdfSaveOptions)
+                    Return
+                Catch ex As Exception
+                End Try
+            End If
+            StubSupport.PlainTextPdf.Write(OutputFileName, System.IO.Path.GetFileName(Path), StubSupport.PlainTextPdf.ReadText(Path), landscape)
         End Sub
 
         Public Sub SaveAs(ByVal FileName As String, Optional ByVal FileFormat As Object = Nothing)
-            Throw New NotImplementedException()
+            ExportAsFixedFormat(FileName, CInt(FileFormat))
         End Sub
 
         Public Sub Close(Optional ByVal SaveChanges As Object = Nothing)
