@@ -2,11 +2,6 @@ Partial Public Class fMain
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Status text shown while no filter is set (RemoveFilter and the form load show it).
-    ''' </summary>
-    Private Const CONST_NO_FILTER As String = "NO FILTER"
-
-    ''' <summary>
     ''' Store ID of the folder being listed; every listed email carries it as its Tag.
     ''' </summary>
     Private strListedStoreID As String = ""
