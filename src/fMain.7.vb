@@ -286,7 +286,7 @@ Err_Handler:
 130:        If intIndex > intLast Then Exit For
 140:        If intIndex >= intFirst AndAlso objItem IsNot Nothing Then
 150:            intAttachments = objItem.Attachments.Count
-160:            lvItem = New ListViewItem(CStr(objItem.SenderName), IIf(intAttachments > 0, "mail_attach", "mail"))
+160:            lvItem = New ListViewItem(CStr(objItem.SenderName), If(intAttachments > 0, "mail_attach", "mail"))
 170:            lvItem.Name = objItem.EntryID
 180:            lvItem.Tag = strListedStoreID
 190:            lvItem.SubItems.Add(CStr(objItem.Subject))
