@@ -169,7 +169,7 @@ Public Class AdvancedWindowTests
         frm.lvEmails.Items(0).Selected = True
         Invoke("lvEmails_DoubleClick", Nothing, Nothing)
         Dim objPreview = Application.OpenForms.OfType(Of frmPreviewEmail)().Single()
-        Assert.Contains("Subject: Note " & frm.lvEmails.Items(0).SubItems(1).Text.Split(" "c)(1), objPreview.tbHeaders.Text)
+        Assert.Contains("Subject: " & frm.lvEmails.Items(0).SubItems(1).Text, objPreview.tbHeaders.Text)
         Assert.Contains("Body", objPreview.tbBody.Text)
         objPreview.Close()
         CloseWindow()
@@ -230,7 +230,7 @@ Public Class AdvancedWindowTests
         Invoke("ListView1_DragDrop", frm.lblBasketInfo, New DragEventArgs(New DataObject(frm.lvEmails.SelectedItems), 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move))
         Drive(Sub() Invoke("cbAdd_Click", Nothing, Nothing), Sub(f) FillFileDialog(f, frm.OFD, strText))
         Dim objDrop As New DataObject(DataFormats.FileDrop, New String() {Path.Combine(strDir, "b.txt")})
-        Invoke("ListView1_DragDrop", frm.lvBasket, New DragEventArgs(objDrop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        Invoke("ListView1_DragDrop", frm.lblBasketInfo, New DragEventArgs(objDrop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
         Assert.Equal(4, frm.lvBasket.Items.Count)
         Assert.True(frm.lvBasket.Visible)
         frm.lvBasket.Items(3).Selected = True
@@ -253,7 +253,9 @@ Public Class AdvancedWindowTests
     <Fact>
     Public Sub Basket_EmptySavesNothing_MissingFileIsSkipped()
         OpenWindow(1)
-        Drive(Sub() Invoke("cmdSaveAsPdfBasket_Click", Nothing, Nothing), Sub(f) Assert.Fail("no dialog expected: " & f.Text))
+        Dim blnDialog = False
+        Drive(Sub() Invoke("cmdSaveAsPdfBasket_Click", Nothing, Nothing), Sub(f) blnDialog = True)
+        Assert.False(blnDialog)
         Dim strGone = Path.Combine(strDir, "gone.txt")
         File.WriteAllText(strGone, "gone")
         Drive(Sub() Invoke("cbAdd_Click", Nothing, Nothing), Sub(f) FillFileDialog(f, frm.OFD, strGone))
