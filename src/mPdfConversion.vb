@@ -28,7 +28,7 @@ Module mPdfConversion
 
         Try
             intErrHandle = 40
-            tiffImage = System.Drawing.Image.FromFile(file)
+            tiffImage = System.Drawing.Image.FromStream(New MemoryStream(System.IO.File.ReadAllBytes(file)))
             intErrHandle = 50
             Dim tiffBitmap As System.Drawing.Bitmap = DirectCast(tiffImage, System.Drawing.Bitmap)
 
@@ -62,7 +62,7 @@ Module mPdfConversion
 
 
                 intErrHandle = 140
-                tiffBitmap.Save(fileFullPath, ImageFormat.Png)
+                Dim objPng As New MemoryStream : tiffBitmap.Save(objPng, ImageFormat.Png) : System.IO.File.WriteAllBytes(fileFullPath, objPng.ToArray())
                 intErrHandle = 150
                 fileArray.Add(fileFullPath)
                 intErrHandle = 160

@@ -1,5 +1,6 @@
 Imports System.Drawing
 Imports System.Drawing.Imaging
+Imports System.IO.Compression
 Imports Footprint.Pst2Pdf
 Imports PdfSharp.Pdf.IO
 
@@ -21,10 +22,10 @@ Public Class ConversionTests
         Return Path.Combine(strDir, strName)
     End Function
 
-    ''' <summary>Text of the PDF's content streams, page by page.</summary>
+    ''' <summary>The PDF's text as pdftotext reads it.</summary>
     Private Shared Function PdfText(strPdf As String) As String
-        Dim objPdf = PdfReader.Open(strPdf, PdfDocumentOpenMode.Import)
-        Return String.Join("", objPdf.Pages.Cast(Of PdfSharp.Pdf.PdfPage).Select(Function(p) Text.Encoding.GetEncoding(1252).GetString(p.Contents.CreateSingleContent().Stream.UnfilteredValue)))
+        Dim objProcess = Process.Start(New ProcessStartInfo("pdftotext", """" & strPdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Return objProcess.StandardOutput.ReadToEnd()
     End Function
 
     Private Shared Function Pages(strPdf As String) As PdfSharp.Pdf.PdfPages
@@ -51,7 +52,7 @@ Public Class ConversionTests
 
     <Fact>
     Public Sub EmlBecomesPdfWithHeaderTableBodyAndAttachmentListedBeforeItsChild()
-        Dim strEml = MakeEml("mail.eml", "notes.txt", Text.Encoding.ASCII.GetBytes("attached notes"))
+        Dim strEml = MakeEml("mail.eml", "notes.txt", System.Text.Encoding.ASCII.GetBytes("attached notes"))
 
         Dim strPdf = ConvertFileToPdf(strEml, InDir("mail.pdf"))
 
@@ -66,18 +67,19 @@ Public Class ConversionTests
     <Fact>
     Public Sub MsgWithNestedEmlAndZipBecomePdfs()
         Dim strZip = InDir("pack.zip")
-        Using objZip = Compression.ZipFile.Open(strZip, Compression.ZipArchiveMode.Create)
+        Using objZip = ZipFile.Open(strZip, ZipArchiveMode.Create)
             Using objWriter As New StreamWriter(objZip.CreateEntry("readme.txt").Open())
                 objWriter.Write("zip text")
             End Using
             objZip.CreateEntryFromFile(MakePng("dot.png", 20, 20), "dot.png")
         End Using
         Dim strEml = MakeEml("inner.eml", "pack.zip", File.ReadAllBytes(strZip))
-        Dim objMsg As New MsgKit.Email(New MsgKit.Sender("alice@example.com", "Alice"), "Outer")
-        objMsg.Recipients.AddTo("bob@example.com", "Bob")
-        objMsg.BodyText = "outer body"
-        objMsg.Attachments.Add(strEml)
-        objMsg.Save(InDir("outer.msg"))
+        Using objMsg As New MsgKit.Email(New MsgKit.Sender("alice@example.com", "Alice"), "Outer")
+            objMsg.Recipients.AddTo("bob@example.com", "Bob")
+            objMsg.BodyText = "outer body"
+            objMsg.Attachments.Add(strEml)
+            objMsg.Save(InDir("outer.msg"))
+        End Using
 
         Assert.NotEqual("", ConvertFileToPdf(InDir("outer.msg"), InDir("outer.pdf")))
 
@@ -88,19 +90,25 @@ Public Class ConversionTests
     <Fact>
     Public Sub ImagesBecomeOnePagePerFrameWithTheEmailPageSize()
         Dim strEmailPdf = ConvertFileToPdf(MakeEml("m.eml", "a.txt", {65}), InDir("m.pdf"))
+        ' Three 4x4 RGB frames, each an uncompressed IFD, its BitsPerSample and its pixels (libgdiplus cannot SaveAdd).
         Dim strTif = InDir("three.tif")
-        Using objFrame As New Bitmap(30, 30)
-            Dim objParams As New EncoderParameters(1)
-            Dim objTiff = ImageCodecInfo.GetImageEncoders().First(Function(c) c.MimeType = "image/tiff")
-            objParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.MultiFrame))
-            objFrame.Save(strTif, objTiff, objParams)
-            objParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.FrameDimensionPage))
-            objFrame.SaveAdd(New Bitmap(30, 30), objParams)
-            objFrame.SaveAdd(New Bitmap(30, 30), objParams)
+        Using objWriter As New BinaryWriter(File.Create(strTif))
+            objWriter.Write({73, 73, 42, 0, 8, 0, 0, 0}.Select(Function(b) CByte(b)).ToArray())
+            For intPage = 0 To 2
+                Dim intIfd = 8 + intPage * 168
+                objWriter.Write(CShort(9))
+                For Each arrTag In {({256, 3, 1, 4}), ({257, 3, 1, 4}), ({258, 3, 3, intIfd + 114}), ({259, 3, 1, 1}), ({262, 3, 1, 2}), ({273, 4, 1, intIfd + 120}), ({277, 3, 1, 3}), ({278, 3, 1, 4}), ({279, 4, 1, 48})}
+                    objWriter.Write(CShort(arrTag(0))) : objWriter.Write(CShort(arrTag(1))) : objWriter.Write(arrTag(2)) : objWriter.Write(arrTag(3))
+                Next
+                objWriter.Write(If(intPage < 2, intIfd + 168, 0))
+                objWriter.Write({8S, 8S, 8S}.SelectMany(Function(x) BitConverter.GetBytes(x)).ToArray())
+                objWriter.Write(New Byte(47) {})
+            Next
         End Using
 
         For Each objCase In {Tuple.Create(MakePng("p.png", 900, 1400), 1), Tuple.Create(MakePng("j.jpg", 40, 40, ImageFormat.Jpeg), 1), Tuple.Create(strTif, 3)}
-            Dim objPages = Pages(ConvertFileToPdf(objCase.Item1, objCase.Item1 & ".pdf"))
+            Assert.Empty(RunWithForms(Sub() ConvertFileToPdf(objCase.Item1, objCase.Item1 & ".pdf"), Sub(f) f.Close(), 60))
+            Dim objPages = Pages(objCase.Item1 & ".pdf")
             Assert.Equal(objCase.Item2, objPages.Count)
             Assert.Equal(Pages(strEmailPdf)(0).Width.Point, objPages(0).Width.Point)
             Assert.Equal(Pages(strEmailPdf)(0).Height.Point, objPages(0).Height.Point)
