@@ -184,7 +184,7 @@ Namespace GemBox.Pdf
         Private _objForm As Forms.PdfInteractiveForm
 
         Public ReadOnly Property Pages As PdfPages
-        Public ReadOnly Property Outlines As PdfOutlineCollection
+        Private _objOutlines As PdfOutlineCollection
         Public ReadOnly Property Info As PdfDocumentInformation
         Public ReadOnly Property ViewerPreferences As PdfViewerPreferences
         Public ReadOnly Property SaveOptions As New PdfSaveOptions()
@@ -200,7 +200,6 @@ Namespace GemBox.Pdf
             For Each p As PS.PdfPage In doc.Pages
                 Pages.Items.Add(New PdfPage(Me, p))
             Next
-            Outlines = New PdfOutlineCollection(doc.Outlines)
             Info = New PdfDocumentInformation(doc)
             ViewerPreferences = New PdfViewerPreferences(doc)
         End Sub
@@ -212,6 +211,17 @@ Namespace GemBox.Pdf
             Set(value As PdfPageMode)
                 Doc.PageMode = CType(CInt(value), PS.PdfPageMode)
             End Set
+        End Property
+
+        ''' <summary>
+        ''' Made on first use: PDFsharp adds an /Outlines entry to a document whose outlines are read,
+        ''' and a document it wrote that way cannot be read back.
+        ''' </summary>
+        Public ReadOnly Property Outlines As PdfOutlineCollection
+            Get
+                If _objOutlines Is Nothing Then _objOutlines = New PdfOutlineCollection(Doc.Outlines)
+                Return _objOutlines
+            End Get
         End Property
 
         Public ReadOnly Property EmbeddedFiles As PdfEmbeddedFileCollection
