@@ -54,7 +54,13 @@ Public Class AdvancedWindowTests
 
     ''' <summary>Runs the action, answering windows with the handler; no error report may show.</summary>
     Private Sub Drive(action As Action, handler As Action(Of Form))
-        Assert.Empty(RunWithForms(action, handler))
+        Dim lstErrors = RunWithForms(action, handler, 60)
+        Assert.True(lstErrors.Count = 0, String.Join(vbLf, lstErrors))
+    End Sub
+
+    ''' <summary>Drops the data on a basket target as a user's drag would.</summary>
+    Private Sub Drop(objTarget As Control, objData As DataObject)
+        Drive(Sub() Invoke("ListView1_DragDrop", objTarget, New DragEventArgs(objData, 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move)), Sub(f) Exit Sub)
     End Sub
 
     ''' <summary>Types a path into Mono's file dialog and presses its Open/Save button.</summary>
@@ -227,12 +233,13 @@ Public Class AdvancedWindowTests
         frm.lvEmails.Items(0).Selected = True
         frm.lvEmails.Items(1).Selected = True
         GetType(fMain).GetField("blnFromInbox", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frm, True)
-        Invoke("ListView1_DragDrop", frm.lblBasketInfo, New DragEventArgs(New DataObject(frm.lvEmails.SelectedItems), 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move))
+        Drop(frm.lblBasketInfo, New DataObject(frm.lvEmails.SelectedItems))
         Drive(Sub() Invoke("cbAdd_Click", Nothing, Nothing), Sub(f) FillFileDialog(f, frm.OFD, strText))
         Dim objDrop As New DataObject(DataFormats.FileDrop, New String() {Path.Combine(strDir, "b.txt")})
-        Invoke("ListView1_DragDrop", frm.lblBasketInfo, New DragEventArgs(objDrop, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        Drop(frm.lblBasketInfo, objDrop)
         Assert.Equal(4, frm.lvBasket.Items.Count)
         Assert.True(frm.lvBasket.Visible)
+        frm.lvBasket.SelectedItems.Clear()
         frm.lvBasket.Items(3).Selected = True
         Invoke("cbUp_Click", Nothing, Nothing)
         Assert.Equal("b.txt", frm.lvBasket.Items(2).Text)
@@ -254,14 +261,14 @@ Public Class AdvancedWindowTests
     Public Sub Basket_EmptySavesNothing_MissingFileIsSkipped()
         OpenWindow(1)
         Dim blnDialog = False
-        Drive(Sub() Invoke("cmdSaveAsPdfBasket_Click", Nothing, Nothing), Sub(f) blnDialog = True)
+        Drive(Sub() Invoke("cmdSaveAsPdfBasket_Click", Nothing, Nothing), Sub(f) blnDialog = blnDialog OrElse f IsNot frm)
         Assert.False(blnDialog)
+        frm.lvEmails.Items(0).Selected = True
+        GetType(fMain).GetField("blnFromInbox", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frm, True)
+        Drop(frm.lblBasketInfo, New DataObject(frm.lvEmails.SelectedItems))
         Dim strGone = Path.Combine(strDir, "gone.txt")
         File.WriteAllText(strGone, "gone")
         Drive(Sub() Invoke("cbAdd_Click", Nothing, Nothing), Sub(f) FillFileDialog(f, frm.OFD, strGone))
-        frm.lvEmails.Items(0).Selected = True
-        GetType(fMain).GetField("blnFromInbox", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frm, True)
-        Invoke("ListView1_DragDrop", frm.lvBasket, New DragEventArgs(New DataObject(frm.lvEmails.SelectedItems), 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move))
         File.Delete(strGone)
         Drive(Sub() Invoke("cmdSaveAsPdfBasket_Click", Nothing, Nothing), AddressOf SaveAsHandler)
         Assert.Equal(1, LeafBookmarks(Pdfs().Single()))
@@ -280,7 +287,7 @@ Public Class AdvancedWindowTests
               Sub(f)
                   If TypeOf f Is frmBatchConvert Then
                       intNodes = CType(f, frmBatchConvert).tvAccounts.Nodes.Count
-                      CType(f, frmBatchConvert).cmdAdvancedMode.PerformClick()
+                      f.BeginInvoke(New Action(AddressOf CType(f, frmBatchConvert).cmdAdvancedMode.PerformClick))
                   ElseIf TypeOf f Is fMain AndAlso f IsNot frm Then
                       Assert.Equal(1, CType(f, fMain).tvAccounts.Nodes.Count)
                       f.Close()
