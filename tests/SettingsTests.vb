@@ -132,6 +132,40 @@ Public Class SettingsTests
         Assert.Equal("EX_|6|100|_V2|BottomRight", String.Join("|", objCourt.batesPrefix, objCourt.batesDigits, objCourt.batesStartAt, objCourt.batesSuffix, objCourt.batesPlacement))
     End Sub
 
+    ''' <summary>
+    ''' New watermark and security templates made from their tabs are stored and can be chosen as
+    ''' the defaults.
+    ''' </summary>
+    <Fact>
+    Public Sub WatermarkAndSecurityTemplates_NewFromTheirTabs_AreStoredAsDefaults()
+        ReadStoredSettings()
+        For Each intTab In {3, 4}
+            Dim intStep = 0
+            Dim lstErrors = RunWithForms(Sub() subShowSettings(intTab),
+                Sub(f)
+                    Dim s = TryCast(f, fSettings), w = TryCast(f, frmWatermark), c = TryCast(f, frmSecurity)
+                    If s IsNot Nothing And intStep = 0 Then
+                        intStep = 1 : f.BeginInvoke(New MethodInvoker(AddressOf If(intTab = 3, s.cbNewWatermark, s.cbNewSecurity).PerformClick))
+                    ElseIf w IsNot Nothing And intStep = 1 Then
+                        w.tbTemplateName.Text = "Draft" : w.tbTexts.Text = "DRAFT"
+                        intStep = 2 : w.cmdSave.PerformClick()
+                    ElseIf c IsNot Nothing And intStep = 1 Then
+                        c.tbTemplateName.Text = "Locked" : c.tbOpenPassword.Text = "open1"
+                        intStep = 2 : c.cmdSave.PerformClick()
+                    ElseIf s IsNot Nothing And intStep = 2 Then
+                        s.cboTemplatesWatermark.Text = If(intTab = 3, "Draft", s.cboTemplatesWatermark.Text)
+                        s.cboTemplatesSecurity.Text = If(intTab = 4, "Locked", s.cboTemplatesSecurity.Text)
+                        intStep = 3 : s.cmdSave.PerformClick()
+                    End If
+                End Sub)
+            Assert.Empty(lstErrors)
+        Next
+        ReadStoredSettings()
+        Assert.Equal("DRAFT", objGlobalSettings.Watermarks.dicList("Draft").watermarkText(0))
+        Assert.Equal("open1", objGlobalSettings.Securitys.dicList("Locked").strOpenPassword)
+        Assert.Equal("Draft|Locked", objGlobalSettings.DefaultTemplateWatermark & "|" & objGlobalSettings.DefaultTemplateSecurity)
+    End Sub
+
     ''' <summary>A stored template with out-of-range numbers opens in the editor without an error.</summary>
     <Fact>
     Public Sub BatesEditor_BadStoredTemplate_OpensWithValuesInRange()
