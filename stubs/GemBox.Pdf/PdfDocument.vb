@@ -184,7 +184,7 @@ Namespace GemBox.Pdf
         Private _objForm As Forms.PdfInteractiveForm
 
         Public ReadOnly Property Pages As PdfPages
-        Private _objOutlines As PdfOutlineCollection
+        Public ReadOnly Property Outlines As PdfOutlineCollection
         Public ReadOnly Property Info As PdfDocumentInformation
         Public ReadOnly Property ViewerPreferences As PdfViewerPreferences
         Public ReadOnly Property SaveOptions As New PdfSaveOptions()
@@ -200,6 +200,7 @@ Namespace GemBox.Pdf
             For Each p As PS.PdfPage In doc.Pages
                 Pages.Items.Add(New PdfPage(Me, p))
             Next
+            Outlines = New PdfOutlineCollection(doc.Outlines)
             Info = New PdfDocumentInformation(doc)
             ViewerPreferences = New PdfViewerPreferences(doc)
         End Sub
@@ -211,17 +212,6 @@ Namespace GemBox.Pdf
             Set(value As PdfPageMode)
                 Doc.PageMode = CType(CInt(value), PS.PdfPageMode)
             End Set
-        End Property
-
-        ''' <summary>
-        ''' Made on first use: PDFsharp adds an /Outlines entry to a document whose outlines are read,
-        ''' and a document it wrote that way cannot be read back.
-        ''' </summary>
-        Public ReadOnly Property Outlines As PdfOutlineCollection
-            Get
-                If _objOutlines Is Nothing Then _objOutlines = New PdfOutlineCollection(Doc.Outlines)
-                Return _objOutlines
-            End Get
         End Property
 
         Public ReadOnly Property EmbeddedFiles As PdfEmbeddedFileCollection
@@ -299,6 +289,8 @@ Namespace GemBox.Pdf
                 p.Render()
             Next
             If _objEmbeddedFiles IsNot Nothing Then _objEmbeddedFiles.WriteNameTree()
+            ' PDFsharp writes an empty outline tree that it cannot read back, so none is written.
+            If Doc.Outlines.Count = 0 Then Doc.Internals.Catalog.Elements.Remove("/Outlines")
         End Sub
 
         ''' <summary>
