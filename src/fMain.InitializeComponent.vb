@@ -253,12 +253,15 @@ Partial Class fMain
         Me.cbAdd.Text = "+"
         Me.cbUp.Name = "cbUp"
         Me.cbUp.Image = Me.il16.Images("up")
+        Me.cbUp.Text = "^"
         Me.cbDown.Name = "cbDown"
         Me.cbDown.Image = Me.il16.Images("down")
+        Me.cbDown.Text = "v"
         Me.cbRemove.Name = "cbRemove"
         Me.cbRemove.Text = "-"
         Me.cbReset.Name = "cbReset"
         Me.cbReset.Image = Me.il16.Images("reset")
+        Me.cbReset.Text = "x"
         Me.cmdSaveAsPdfBasket.AutoSize = True
         Me.cmdSaveAsPdfBasket.Name = "cmdSaveAsPdfBasket"
         Me.cmdSaveAsPdfBasket.Text = "Save As PDF"

@@ -10,6 +10,8 @@ Imports Footprint.Pst2Pdf
 Public Class AdvancedWindowTests
     Private ReadOnly strDir As String = Path.Combine(Path.GetTempPath(), "adv" & Guid.NewGuid().ToString("N"))
     Private frm As fMain
+    Private blnDriving As Boolean
+    Private ReadOnly setClicked As New HashSet(Of Form)
 
     ''' <summary>
     ''' Settings and licence as Sub Main loads them, then a new advanced window with a store of
@@ -17,6 +19,8 @@ Public Class AdvancedWindowTests
     ''' button and file dialog, and Inbox listed by clicking it.
     ''' </summary>
     Private Sub OpenWindow(intCount As Integer, Optional intPerPage As Integer = 0)
+        Sql = ""
+        enFilterData = Nothing
         colItems = New Dictionary(Of String, String)
         colPSTs = New Dictionary(Of String, String)
         colBasketItems = New Dictionary(Of String, sBasketItem)
@@ -48,39 +52,49 @@ Public Class AdvancedWindowTests
         Return frm.tvAccounts.Nodes(0).Nodes(0)
     End Function
 
-    Private Function Invoke(strName As String, ParamArray arrArgs As Object()) As Object
-        Return GetType(fMain).GetMethod(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(frm, arrArgs)
-    End Function
+    ''' <summary>Calls a handler of the window; outside Drive it runs under the driver too, so an error report fails the test instead of waiting.</summary>
+    Private Sub Invoke(strName As String, ParamArray arrArgs As Object())
+        Dim objMethod = GetType(fMain).GetMethod(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+        If blnDriving Then objMethod.Invoke(frm, arrArgs) Else Drive(Sub() objMethod.Invoke(frm, arrArgs), Sub(f) Exit Sub)
+    End Sub
 
     ''' <summary>Runs the action, answering windows with the handler; no error report may show.</summary>
     Private Sub Drive(action As Action, handler As Action(Of Form))
+        setClicked.Clear()
+        blnDriving = True
         Dim lstErrors = RunWithForms(action, handler, 60)
+        blnDriving = False
         Assert.True(lstErrors.Count = 0, String.Join(vbLf, lstErrors))
+    End Sub
+
+    ''' <summary>Clicks once per window, after the driver's tick returns, so whatever the click opens cannot stall the driver.</summary>
+    Private Sub ClickLater(f As Form, objButton As Button)
+        If setClicked.Add(f) Then f.BeginInvoke(New Action(AddressOf objButton.PerformClick))
     End Sub
 
     ''' <summary>Drops the data on a basket target as a user's drag would.</summary>
     Private Sub Drop(objTarget As Control, objData As DataObject)
-        Drive(Sub() Invoke("ListView1_DragDrop", objTarget, New DragEventArgs(objData, 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move)), Sub(f) Exit Sub)
+        Invoke("ListView1_DragDrop", objTarget, New DragEventArgs(objData, 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move))
     End Sub
 
     ''' <summary>Types a path into Mono's file dialog and presses its Open/Save button.</summary>
-    Private Shared Sub FillFileDialog(f As Form, objDialog As FileDialog, strPath As String)
+    Private Sub FillFileDialog(f As Form, objDialog As FileDialog, strPath As String)
         If f.GetType().Name <> "DialogForm" Then Return
         Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic
         CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(objDialog), ComboBox).Text = strPath
-        CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(objDialog), Button).PerformClick()
+        ClickLater(f, GetType(FileDialog).GetField("openSaveButton", flags).GetValue(objDialog))
     End Sub
 
     ''' <summary>Answers the save-as dialogs with this test's folder and Convert.</summary>
     Private Sub SaveAsHandler(f As Form)
         If TypeOf f Is fSaveAsPdfEmails Then
             CType(f, fSaveAsPdfEmails).tbDestinationFolder.Text = strDir
-            CType(f, fSaveAsPdfEmails).cmdConvert.PerformClick()
+            ClickLater(f, CType(f, fSaveAsPdfEmails).cmdConvert)
         ElseIf TypeOf f Is fSaveAsPdfPst Then
             CType(f, fSaveAsPdfPst).tbDestinationFolder.Text = strDir
-            CType(f, fSaveAsPdfPst).cmdConvert.PerformClick()
+            ClickLater(f, CType(f, fSaveAsPdfPst).cmdConvert)
         ElseIf TypeOf f Is fSaveAsPdfEmail Then
-            CType(f, fSaveAsPdfEmail).cmdConvert.PerformClick()
+            ClickLater(f, CType(f, fSaveAsPdfEmail).cmdConvert)
         Else
             FillFileDialog(f, frm.SaveFileDialog1, Path.Combine(strDir, "one.pdf"))
         End If
@@ -158,7 +172,7 @@ Public Class AdvancedWindowTests
               Sub(f)
                   If TypeOf f Is frmFilters Then
                       CType(f, frmFilters).tbKeywords.Text = "Invoice"
-                      CType(f, frmFilters).cmdOK.PerformClick()
+                      ClickLater(f, CType(f, frmFilters).cmdOK)
                   End If
               End Sub)
         Assert.Equal("Inbox (3/30)", Inbox().Text)
@@ -287,7 +301,7 @@ Public Class AdvancedWindowTests
               Sub(f)
                   If TypeOf f Is frmBatchConvert Then
                       intNodes = CType(f, frmBatchConvert).tvAccounts.Nodes.Count
-                      f.BeginInvoke(New Action(AddressOf CType(f, frmBatchConvert).cmdAdvancedMode.PerformClick))
+                      ClickLater(f, CType(f, frmBatchConvert).cmdAdvancedMode)
                   ElseIf TypeOf f Is fMain AndAlso f IsNot frm Then
                       Assert.Equal(1, CType(f, fMain).tvAccounts.Nodes.Count)
                       f.Close()
