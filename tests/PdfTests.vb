@@ -8,6 +8,7 @@ Imports PdfSharp.Pdf.IO
 ''' on PDFs made by its own CreateBlankPdf, checked with poppler's pdfinfo/pdftotext/pdfdetach.
 ''' </summary>
 Public Class PdfTests
+    Implements IDisposable
     Private ReadOnly strDir As String = Path.Combine(Path.GetTempPath(), "pdftests_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
@@ -18,6 +19,15 @@ Public Class PdfTests
         PDFBates = New cBate
         dicPdfsList.Clear()
         dicFilesToBeEmbeddedToPdf.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' Leaves no stamp or security behind for the other classes' jobs.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        PDFWatermark = New cWatermark
+        PDFSecurity = New cSecurity
+        PDFBates = New cBate
     End Sub
 
     Private Function MakePdf(strName As String, Optional intPages As Integer = 1) As String
@@ -242,15 +252,15 @@ Public Class PdfTests
         File.WriteAllText(strBad, "not a pdf at all")
         dicPdfsList.Add("a", New mPDF.cPdf With {.PdfPath = MakePdf("a.pdf")})
         dicPdfsList.Add("bad", New mPDF.cPdf With {.PdfPath = strBad, .pdfBookmark = "bad.pdf"})
-        Dim intBoxes = 0
+        Dim setBoxes As New HashSet(Of Form)
         Dim strOut As String = Nothing
         Dim lstErrors = RunWithForms(Sub() strOut = PerformPDFMerger(Path.Combine(strDir, "u.pdf")),
             Sub(f)
-                intBoxes += 1
+                setBoxes.Add(f)
                 f.Close()
             End Sub)
         Assert.Empty(lstErrors)
-        Assert.Equal(1, intBoxes)
+        Assert.Single(setBoxes)
         Assert.True(dicFilesToBeEmbeddedToPdf.ContainsKey(strBad))
         Assert.Contains("Pages:           1", Tool("pdfinfo", """" & strOut & """"))
     End Sub
