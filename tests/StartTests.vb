@@ -28,6 +28,48 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
+    ''' A trial whose mark was written 31 days ago: the start opens the licence window, and the
+    ''' batch window's "Save All as PDF" asks for the licence again instead of converting. The stored mark
+    ''' and the licence state are put back afterwards.
+    ''' </summary>
+    <Fact>
+    Public Sub ExpiredTrial_OpensLicenceAtStart_AndBlocksConversion()
+        Dim strSaved = ReadSettingFromRegistry("", "linfo")
+        Dim objSettingsBefore = objGlobalSettings, blnEvalBefore = blnEval, blnRegisteredBefore = blnRegistered, intDaysBefore = intRemainingdays
+        Try
+            objGlobalSettings = New cSettings
+            WriteLicenseXML(fncBuildRegText(fncGetUniqueString(), GetCuluturedDate(fncISODate(Now.AddDays(-31)))))
+            Dim intLicenceWindows = 0, blnProgress = False, blnClicked = False
+            Dim lstErrors = RunWithForms(AddressOf mMain.Main,
+                Sub(f)
+                    If TypeOf f Is fLicense Then
+                        intLicenceWindows += 1
+                        f.Close()
+                    ElseIf TypeOf f Is fProgress Then
+                        blnProgress = True
+                    ElseIf TypeOf f Is frmBatchConvert Then
+                        If blnClicked Then
+                            f.Close()
+                        Else
+                            blnClicked = True
+                            ' The handler of "Save All as PDF", which is enabled once a PST is open.
+                            f.BeginInvoke(New MethodInvoker(Sub() GetType(frmBatchConvert).GetMethod("BatchConvertImapToPdf", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)))
+                        End If
+                    End If
+                End Sub)
+            Assert.Empty(lstErrors)
+            Assert.Equal(0, intRemainingdays)
+            Assert.Equal(2, intLicenceWindows)
+            Assert.False(blnProgress)
+            Assert.False(blnEval Or blnRegistered)
+        Finally
+            WriteSettingToRegistry("", "linfo", strSaved)
+            objGlobalSettings = objSettingsBefore
+            blnEval = blnEvalBefore : blnRegistered = blnRegisteredBefore : intRemainingdays = intDaysBefore
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The licence text survives the registry round trip, and text it did not write never reads
     ''' back as a licence.
     ''' </summary>
