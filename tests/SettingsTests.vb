@@ -7,6 +7,17 @@ Imports StubSupport
 ''' them. Activation only ever talks to the refusing licence-server stand-in on 127.0.0.1.
 ''' </summary>
 Public Class SettingsTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' Leaves no default template behind, so the other classes' saves are not stamped or locked.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each strName In {"DefaultTemplateWatermark", "DefaultTemplateSecurity", "DefaultTemplateBates"}
+            WriteSettingToRegistry("", strName, "")
+        Next
+        ReadStoredSettings()
+    End Sub
 
     Private Shared Sub ReadStoredSettings()
         objGlobalSettings = New cSettings
