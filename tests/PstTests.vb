@@ -152,4 +152,43 @@ Public Class PstTests
         Assert.Null(objRdoSession.GetFolderFromPath("\\Good\Nowhere"))
         Assert.Null(objRdoSession.GetFolderFromID(f.tvAccounts.Nodes(0).Nodes(0).Name, "other store"))
     End Sub
+
+    ''' <summary>
+    ''' Starts the program (Sub Main); in its batch window opens arrStores, checks every folder and
+    ''' starts the batch conversion, whose options dialog fnOptions fills. Returns the error reports.
+    ''' </summary>
+    Private Function RunBatch(fnOptions As Action(Of fSaveAsPdfPst), ParamArray arrStores As String()) As List(Of String)
+        Dim blnStarted = False
+        colPSTs = New Dictionary(Of String, String)
+        Return RunWithForms(AddressOf mMain.Main,
+            Sub(f)
+                If TypeOf f Is frmBatchConvert AndAlso Not blnStarted Then
+                    blnStarted = True
+                    Dim b = CType(f, frmBatchConvert)
+                    For Each strStore In arrStores
+                        CallPrivate(b, "LoadPST", strStore)
+                    Next
+                    b.lblAccountsList.Checked = True
+                    ' Posted, so the modal windows it opens run outside this timer tick.
+                    b.BeginInvoke(Sub()
+                                      CallPrivate(b, "cmdStartBatchConversionToPdf_Click", Nothing, EventArgs.Empty)
+                                      b.Close()
+                                  End Sub)
+                ElseIf TypeOf f Is fSaveAsPdfPst Then
+                    Dim d = CType(f, fSaveAsPdfPst)
+                    d.tbDestinationFolder.Text = Path.Combine(strDir, "out")
+                    fnOptions(d)
+                    d.cmdConvert.PerformClick()
+                End If
+            End Sub)
+    End Function
+
+    <Fact>
+    Public Sub BatchEachEmail()
+        Directory.CreateDirectory(Path.Combine(strDir, "out"))
+        Dim lst = RunBatch(Sub(d) d.cmbPDF.SelectedIndex = 0, MakeStore("One"), MakeStore("Two"))
+        Console.WriteLine(String.Join(vbLf, lst))
+        Console.WriteLine(String.Join(vbLf, Directory.GetFiles(strDir, "*", SearchOption.AllDirectories)))
+        Assert.Empty(lst)
+    End Sub
 End Class
