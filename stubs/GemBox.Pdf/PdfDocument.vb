@@ -213,13 +213,9 @@ Namespace GemBox.Pdf
             End Set
         End Property
 
-        ''' <summary>
-        ''' Made on first use: PDFsharp adds an /Outlines entry to a document whose outlines are read,
-        ''' and a document it wrote that way cannot be read back.
-        ''' </summary>
         Public ReadOnly Property Outlines As PdfOutlineCollection
             Get
-                If _objOutlines Is Nothing Then _objOutlines = New PdfOutlineCollection(Doc.Outlines)
+                If _objOutlines Is Nothing Then _objOutlines = New PdfOutlineCollection(Doc)
                 Return _objOutlines
             End Get
         End Property

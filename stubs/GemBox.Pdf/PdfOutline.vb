@@ -9,35 +9,51 @@ Namespace GemBox.Pdf
     ''' </summary>
     Public Class PdfOutlineCollection
         Implements IEnumerable(Of PdfOutline)
-        Private ReadOnly _coll As PS.PdfOutlineCollection
+        Private _coll As PS.PdfOutlineCollection
+        Private ReadOnly _doc As PS.PdfDocument
 
         Friend Sub New(coll As PS.PdfOutlineCollection)
             _coll = coll
         End Sub
 
+        ''' <summary>
+        ''' A document's outlines, taken from PDFsharp only when the document has them or one is
+        ''' added: PDFsharp adds an /Outlines entry when they are read, and a document it wrote that
+        ''' way cannot be read back (so counting a PDF's bookmarks before a merge must not add it).
+        ''' </summary>
+        Friend Sub New(doc As PS.PdfDocument)
+            _doc = doc
+        End Sub
+
+        Private Function Coll(blnCreate As Boolean) As PS.PdfOutlineCollection
+            If _coll Is Nothing AndAlso (blnCreate OrElse _doc.Internals.Catalog.Elements.ContainsKey("/Outlines")) Then _coll = _doc.Outlines
+            Return _coll
+        End Function
+
         Public ReadOnly Property Count As Integer
             Get
-                Return _coll.Count
+                Return If(Coll(False) Is Nothing, 0, _coll.Count)
             End Get
         End Property
 
         Public Sub RemoveAt(index As Integer)
-            _coll.RemoveAt(index)
+            Coll(True).RemoveAt(index)
         End Sub
 
         Public Function AddLast(title As String) As PdfOutline
             Dim o As New PS.PdfOutline() With {.Title = title}
-            _coll.Add(o)
+            Coll(True).Add(o)
             Return New PdfOutline(o)
         End Function
 
         Public Function AddBefore(outline As PdfOutline, title As String) As PdfOutline
             Dim o As New PS.PdfOutline() With {.Title = title}
-            _coll.Insert(_coll.IndexOf(outline.Outline), o)
+            Coll(True).Insert(_coll.IndexOf(outline.Outline), o)
             Return New PdfOutline(o)
         End Function
 
         Public Function GetEnumerator() As IEnumerator(Of PdfOutline) Implements IEnumerable(Of PdfOutline).GetEnumerator
+            If Coll(False) Is Nothing Then Return Enumerable.Empty(Of PdfOutline)().GetEnumerator()
             Return _coll.Select(Function(o) New PdfOutline(o)).GetEnumerator()
         End Function
 
