@@ -34,11 +34,17 @@ Public Class PstTests
         Return strPath
     End Function
 
-    Private Shared Sub AddMail(objZip As ZipArchive, strEntry As String, strFrom As String, strTo As String, strSubject As String, strDate As String, Optional strBody As String = "Hello")
+    Private Shared Sub AddMail(objZip As ZipArchive, strEntry As String, strFrom As String, strTo As String, strSubject As String, strDate As String, Optional strBody As String = "Hello", Optional strAttachment As String = "")
         Using w As New StreamWriter(objZip.CreateEntry(strEntry).Open())
             w.Write("From: " & strFrom & vbCrLf & "To: " & strTo & vbCrLf & "Subject: " & strSubject & vbCrLf &
-                    "Date: " & strDate & ":00 " & Date.Now.ToString("zzz").Replace(":", "") & vbCrLf &
-                    "Content-Type: text/plain" & vbCrLf & vbCrLf & strBody & vbCrLf)
+                    "Date: " & strDate & ":00 " & Date.Now.ToString("zzz").Replace(":", "") & vbCrLf)
+            If strAttachment = "" Then
+                w.Write("Content-Type: text/plain" & vbCrLf & vbCrLf & strBody & vbCrLf)
+            Else
+                w.Write("Content-Type: multipart/mixed; boundary=XX" & vbCrLf & vbCrLf & "--XX" & vbCrLf & "Content-Type: text/plain" & vbCrLf & vbCrLf & strBody & vbCrLf &
+                        "--XX" & vbCrLf & "Content-Type: text/plain; name=" & strAttachment & vbCrLf & "Content-Disposition: attachment; filename=" & strAttachment & vbCrLf & vbCrLf &
+                        "attached text" & vbCrLf & "--XX--" & vbCrLf)
+            End If
         End Using
     End Sub
 
@@ -153,42 +159,175 @@ Public Class PstTests
         Assert.Null(objRdoSession.GetFolderFromID(f.tvAccounts.Nodes(0).Nodes(0).Name, "other store"))
     End Sub
 
+    Private ReadOnly strOut As String = Path.Combine(strDir, "out")
+    Private ReadOnly lstBoxes As New List(Of Form)
+
     ''' <summary>
-    ''' Starts the program (Sub Main); in its batch window opens arrStores, checks every folder and
-    ''' starts the batch conversion, whose options dialog fnOptions fills. Returns the error reports.
+    ''' Starts the program (Sub Main) and, in the batch window it opens, runs fnJob outside the
+    ''' driver's timer tick (so the job's own modal windows get their turns), then closes the window.
+    ''' fnDialog handles every other window; message boxes (the trial one comes from the worker
+    ''' thread) are closed on their own thread and kept in lstBoxes. Returns the error reports.
     ''' </summary>
-    Private Function RunBatch(fnOptions As Action(Of fSaveAsPdfPst), ParamArray arrStores As String()) As List(Of String)
+    Private Function RunInWindow(fnJob As Action(Of frmBatchConvert), Optional fnDialog As Action(Of Form) = Nothing) As List(Of String)
         Dim blnStarted = False
+        Directory.CreateDirectory(strOut)
         colPSTs = New Dictionary(Of String, String)
+        objRdoSessionCollection.Clear()
         Return RunWithForms(AddressOf mMain.Main,
             Sub(f)
-                If TypeOf f Is frmBatchConvert AndAlso Not blnStarted Then
+                If TypeOf f Is frmBatchConvert Then
+                    If Not blnStarted Then f.BeginInvoke(Sub()
+                                                             fnJob(CType(f, frmBatchConvert))
+                                                             f.Close()
+                                                         End Sub)
                     blnStarted = True
-                    Dim b = CType(f, frmBatchConvert)
-                    For Each strStore In arrStores
-                        CallPrivate(b, "LoadPST", strStore)
-                    Next
-                    b.lblAccountsList.Checked = True
-                    ' Posted, so the modal windows it opens run outside this timer tick.
-                    b.BeginInvoke(Sub()
-                                      CallPrivate(b, "cmdStartBatchConversionToPdf_Click", Nothing, EventArgs.Empty)
-                                      b.Close()
-                                  End Sub)
-                ElseIf TypeOf f Is fSaveAsPdfPst Then
-                    Dim d = CType(f, fSaveAsPdfPst)
-                    d.tbDestinationFolder.Text = Path.Combine(strDir, "out")
-                    fnOptions(d)
-                    d.cmdConvert.PerformClick()
+                ElseIf f.GetType().Name = "MessageBoxForm" Then
+                    If Not lstBoxes.Contains(f) Then lstBoxes.Add(f) : f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
+                ElseIf fnDialog IsNot Nothing Then
+                    fnDialog(f)
                 End If
             End Sub)
     End Function
 
+    ''' <summary>
+    ''' Opens arrStores in the window, checks all folders and starts the batch conversion; its
+    ''' options dialog gets PDF type intType and the radio button strOption.
+    ''' </summary>
+    Private Function RunBatch(intType As Integer, strOption As String, ParamArray arrStores As String()) As List(Of String)
+        Return RunInWindow(Sub(b)
+                               For Each strStore In arrStores
+                                   CallPrivate(b, "LoadPST", strStore)
+                               Next
+                               b.lblAccountsList.Checked = True
+                               CallPrivate(b, "cmdStartBatchConversionToPdf_Click", Nothing, EventArgs.Empty)
+                           End Sub, Sub(d) Convert(d, intType, strOption))
+    End Function
+
+    ''' <summary>Fills a save dialog (fSaveAsPdfPst or fSaveAsPdfEmails) and presses Convert.</summary>
+    Private Sub Convert(d As Form, intType As Integer, strOption As String)
+        If Not (TypeOf d Is fSaveAsPdfPst OrElse TypeOf d Is fSaveAsPdfEmails) Then Return
+        Dim fnCtl = Function(strName As String) d.GetType().GetProperty(strName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(d)
+        fnCtl("tbDestinationFolder").Text = strOut
+        fnCtl("cmbPDF").SelectedIndex = intType
+        fnCtl(strOption).Checked = True
+        fnCtl("cmdConvert").PerformClick()
+    End Sub
+
+    Private Function OutFiles(strSub As String) As String
+        Return String.Join(",", Directory.GetFiles(Path.Combine(strOut, strSub)).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s, StringComparer.Ordinal))
+    End Function
+
+    Private Shared Function Bookmarks(c As PdfSharp.Pdf.PdfOutlineCollection) As String
+        Return String.Join(",", c.Select(Function(o) o.Title & If(o.Outlines.Count > 0, "[" & Bookmarks(o.Outlines) & "]", "")))
+    End Function
+
+    ''' <summary>
+    ''' The six attachment options of the batch run with one PDF per email, on two mails with a
+    ''' text attachment each: PDFs named by the naming settings (received time and subject).
+    ''' </summary>
     <Fact>
-    Public Sub BatchEachEmail()
-        Directory.CreateDirectory(Path.Combine(strDir, "out"))
-        Dim lst = RunBatch(Sub(d) d.cmbPDF.SelectedIndex = 0, MakeStore("One"), MakeStore("Two"))
-        Console.WriteLine(String.Join(vbLf, lst))
-        Console.WriteLine(String.Join(vbLf, Directory.GetFiles(strDir, "*", SearchOption.AllDirectories)))
-        Assert.Empty(lst)
+    Public Sub BatchEachEmailGivesEachAttachmentOptionItsResult()
+        Dim strStore = Path.Combine(strDir, "Att.pst")
+        Using objZip = ZipFile.Open(strStore, ZipArchiveMode.Create)
+            AddMail(objZip, "Inbox/a.eml", "Alice <alice@x.com>", "Bob <bob@y.com>", "First", "05 Mar 2024 12:00", "Hello", "notes.txt")
+            AddMail(objZip, "Inbox/b.eml", "Alice <alice@x.com>", "Bob <bob@y.com>", "Second", "06 Mar 2024 12:00", "Hello", "b.txt")
+        End Using
+        Const First = "2024-03-05-12-00-00-First", Second = "2024-03-06-12-00-00-Second"
+        For Each objCase In {({"optNone", ""}), ({"optAttachmentToPdf", "---notes.txt.pdf"}), ({"optExtractAttachment", "---notes.txt"}),
+                             ({"optEmbedAttachment", ""}), ({"optCombineAttachmentsToOnePdf", "_AttachmentsMerged.pdf"}), ({"optCombineEmailAndAttachmentsToOnePdf", ""})}
+            If Directory.Exists(strOut) Then Directory.Delete(strOut, True)
+            Assert.Empty(RunBatch(0, objCase(0), strStore))
+            Dim lstExpected = {First & ".pdf", Second & ".pdf"}.Concat(If(objCase(1) = "", {}, {First & objCase(1), Second & objCase(1).Replace("notes", "b")}))
+            Assert.Equal(String.Join(",", lstExpected.OrderBy(Function(s) s, StringComparer.Ordinal)), OutFiles("Att\Inbox"))
+            Dim strPdf = Path.Combine(strOut, "Att", "Inbox", First & ".pdf")
+            Assert.Equal(If(objCase(0) = "optCombineEmailAndAttachmentsToOnePdf", 2, 1), PdfSharp.Pdf.IO.PdfReader.Open(strPdf, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).PageCount)
+            Dim objDetach = Process.Start(New ProcessStartInfo("pdfdetach", "-list """ & strPdf & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Assert.Equal(objCase(0) = "optEmbedAttachment", objDetach.StandardOutput.ReadToEnd().Contains("notes.txt"))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' One PDF per folder, then one per PST, from the checked folders of two stores (Sub of the
+    ''' second store unchecked): merged PDFs with bookmarks per folder and email.
+    ''' </summary>
+    <Fact>
+    Public Sub BatchMergesPerFolderAndPerPstWithBookmarks()
+        Dim strOne = MakeStore("One"), strTwo = MakeStore("Two")
+        For intType = 1 To 2
+            Dim intRun = intType
+            Assert.Empty(RunInWindow(Sub(b)
+                                         CallPrivate(b, "LoadPST", strOne)
+                                         CallPrivate(b, "LoadPST", strTwo)
+                                         b.lblAccountsList.Checked = True
+                                         b.tvAccounts.Nodes(1).Nodes(0).Nodes(0).Checked = False
+                                         CallPrivate(b, "cmdStartBatchConversionToPdf_Click", Nothing, EventArgs.Empty)
+                                     End Sub, Sub(d) Convert(d, intRun, If(intRun = 1, "optCombineFolderNone", "optCombinePstNone"))))
+        Next
+        Assert.Equal("Inbox.pdf", OutFiles("One\Inbox"))
+        Assert.Equal("Sub.pdf", OutFiles("One\Inbox\Sub"))
+        Assert.False(Directory.Exists(Path.Combine(strOut, "Two", "Inbox", "Sub")))
+        Assert.Equal("One.pdf,Two.pdf", OutFiles(""))
+        Dim objPdf = PdfSharp.Pdf.IO.PdfReader.Open(Path.Combine(strOut, "One.pdf"), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        Assert.Equal(6, objPdf.PageCount)
+        Const Inbox = "2024-03-06-12-00-00-Budget,2024-03-05-12-00-00-Budget 2024,2024-03-05-12-00-00-Budget,2024-03-05-12-00-00-Budget- 001,2024-03-05-12-00-00-Lunch"
+        Assert.Equal("Inbox (5)[" & Inbox & ",Sub (1)[2024-03-04-23-30-00-OBrien notes]]", Bookmarks(objPdf.Outlines))
+        Assert.Equal(Inbox, Bookmarks(PdfSharp.Pdf.IO.PdfReader.Open(Path.Combine(strOut, "One", "Inbox", "Inbox.pdf"), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).Outlines))
+    End Sub
+
+    ''' <summary>
+    ''' The tree's context menu converts the clicked folder only, with the filter applied (keyword
+    ''' "budget" from "alice": three of Inbox's five mails), into the chosen folder itself.
+    ''' </summary>
+    <Fact>
+    Public Sub ContextMenuConvertsTheClickedFolderWithTheFilter()
+        Dim strOne = MakeStore("One")
+        Assert.Empty(RunInWindow(Sub(b)
+                                     CallPrivate(b, "LoadPST", strOne)
+                                     Dim objNode = b.tvAccounts.Nodes(0).Nodes(0)
+                                     CallPrivate(b, "tvAccounts_NodeMouseClick", Nothing, New TreeNodeMouseClickEventArgs(objNode, MouseButtons.Right, 1, 0, 0))
+                                     CallPrivate(b, "cbFilterPst_Click", Nothing, EventArgs.Empty)
+                                     CallPrivate(b, "ToolStripMenuItem3_Click", Nothing, EventArgs.Empty)
+                                 End Sub,
+                                 Sub(d)
+                                     If TypeOf d Is frmFilters Then
+                                         CType(d, frmFilters).tbKeywords.Text = "budget"
+                                         CType(d, frmFilters).tbFrom.Text = "alice"
+                                         CType(d, frmFilters).cmdOK.PerformClick()
+                                     ElseIf TypeOf d Is fSaveAsPdfEmails Then
+                                         Convert(d, 0, "optNone")
+                                     End If
+                                 End Sub))
+        Assert.Equal("2024-03-05-12-00-00-Budget 2024.pdf,2024-03-05-12-00-00-Budget.pdf,2024-03-06-12-00-00-Budget.pdf", OutFiles(""))
+    End Sub
+
+    ''' <summary>
+    ''' In trial a folder stops after 101 of its 102 mails, and the program says so once.
+    ''' </summary>
+    <Fact>
+    Public Sub TrialCapStopsAFolderAfter101ItemsWithTheProgramsMessage()
+        Dim strStore = Path.Combine(strDir, "Big.pst")
+        Using objZip = ZipFile.Open(strStore, ZipArchiveMode.Create)
+            For i = 1 To 102
+                AddMail(objZip, "Inbox/" & i & ".eml", "a@x.com", "b@y.com", "Mail " & i, "05 Mar 2024 12:00")
+            Next
+        End Using
+        Assert.Empty(RunBatch(0, "optNone", strStore))
+        Assert.Equal(101, Directory.GetFiles(Path.Combine(strOut, "Big", "Inbox")).Length)
+        Assert.Equal("PST 2 PDF Converter", lstBoxes.Single().Text)
+    End Sub
+
+    ''' <summary>
+    ''' With no folder checked the batch run tells the user and converts nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub BatchWithNoFolderCheckedConvertsNothing()
+        Dim strOne = MakeStore("One")
+        Assert.Empty(RunInWindow(Sub(b)
+                                     CallPrivate(b, "LoadPST", strOne)
+                                     b.lblAccountsList.Checked = False
+                                     CallPrivate(b, "cmdStartBatchConversionToPdf_Click", Nothing, EventArgs.Empty)
+                                 End Sub, Sub(d) Convert(d, 0, "optNone")))
+        Assert.Single(lstBoxes)
+        Assert.Empty(Directory.GetFileSystemEntries(strOut))
     End Sub
 End Class
