@@ -15,6 +15,7 @@ Public Class ConversionTests
         Directory.CreateDirectory(strDir)
         objGlobalSettings = New cSettings With {.IncludeCC = 1, .IncludeBCC = 1}
         intAttachmentType = enPDFExportMode.CombineEmailAndAttachmentsToOnePdf
+        PstFolderPrefix = ""
         dicPdfsList.Clear()
     End Sub
 

@@ -9,12 +9,40 @@ Imports StubSupport
 Public Class SettingsTests
     Implements IDisposable
 
+    Private ReadOnly dicStored As Dictionary(Of String, Object) = Snapshot()
+
     ''' <summary>
-    ''' Leaves no default template behind, so the other classes' saves are not stamped or locked.
+    ''' The stored settings but the licence, by "subkey|value name", so that each test can give them back.
+    ''' </summary>
+    Private Shared Function Snapshot() As Dictionary(Of String, Object)
+        Dim dic As New Dictionary(Of String, Object)
+        Using objRoot = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\PeldeNor\PTPC")
+            For Each strKey In {""}.Concat(objRoot.GetSubKeyNames())
+                Using objKey = If(strKey = "", objRoot.OpenSubKey(""), objRoot.OpenSubKey(strKey))
+                    For Each strName In objKey.GetValueNames().Where(Function(x) x <> "linfo")
+                        dic(strKey & "|" & strName) = objKey.GetValue(strName)
+                    Next
+                End Using
+            Next
+        End Using
+        Return dic
+    End Function
+
+    ''' <summary>
+    ''' Gives back the settings as they were before the test, so the other classes' jobs run on them.
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each strName In {"DefaultTemplateWatermark", "DefaultTemplateSecurity", "DefaultTemplateBates"}
-            WriteSettingToRegistry("", strName, "")
+        For Each kv In Snapshot().Where(Function(x) Not dicStored.ContainsKey(x.Key))
+            Dim arrKey = kv.Key.Split("|"c)
+            Using objKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(("Software\PeldeNor\PTPC\" & arrKey(0)).TrimEnd("\"c), True)
+                objKey.DeleteValue(arrKey(1))
+            End Using
+        Next
+        For Each kv In dicStored
+            Dim arrKey = kv.Key.Split("|"c)
+            Using objKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(("Software\PeldeNor\PTPC\" & arrKey(0)).TrimEnd("\"c))
+                objKey.SetValue(arrKey(1), kv.Value)
+            End Using
         Next
         ReadStoredSettings()
     End Sub
