@@ -61,7 +61,7 @@ Public Class PdfTests
         Assert.Empty(RunWithForms(Sub() AddPageNumberAndFooterCaption(strFile), Sub(f) f.Close(), 30))
     End Sub
 
-    Private Shared Function Tool(strExe As String, strArgs As String) As String
+    Friend Shared Function Tool(strExe As String, strArgs As String) As String
         Dim p = Process.Start(New ProcessStartInfo(strExe, strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
         Dim strOut = p.StandardOutput.ReadToEnd() & p.StandardError.ReadToEnd()
         p.WaitForExit()

@@ -21,7 +21,7 @@ Public Class PstTests
     ''' Inbox: five mails, only a.eml matching keyword "budget", sender "alice", recipient "bob"
     ''' and 5 March 2024; each other mail misses exactly one of them. Inbox\Sub: one mail.
     ''' </summary>
-    Private Function MakeStore(strName As String) As String
+    Friend Function MakeStore(strName As String) As String
         Dim strPath = Path.Combine(strDir, strName & ".pst")
         Using objZip = ZipFile.Open(strPath, ZipArchiveMode.Create)
             AddMail(objZip, "Inbox/a.eml", "Alice <alice@x.com>", "Bob <bob@y.com>", "Budget 2024", "05 Mar 2024 12:00")
@@ -48,7 +48,7 @@ Public Class PstTests
         End Using
     End Sub
 
-    Private Shared Sub CallPrivate(o As Object, strName As String, ParamArray args As Object())
+    Friend Shared Sub CallPrivate(o As Object, strName As String, ParamArray args As Object())
         o.GetType().GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, args)
     End Sub
 
@@ -159,7 +159,7 @@ Public Class PstTests
         Assert.Null(objRdoSession.GetFolderFromID(f.tvAccounts.Nodes(0).Nodes(0).Name, "other store"))
     End Sub
 
-    Private ReadOnly strOut As String = Path.Combine(strDir, "out")
+    Friend ReadOnly strOut As String = Path.Combine(strDir, "out")
     Private ReadOnly lstBoxes As New List(Of Form)
 
     ''' <summary>
@@ -168,7 +168,7 @@ Public Class PstTests
     ''' fnDialog handles every other window; message boxes (the trial one comes from the worker
     ''' thread) are closed on their own thread and kept in lstBoxes. Returns the error reports.
     ''' </summary>
-    Private Function RunInWindow(fnJob As Action(Of frmBatchConvert), Optional fnDialog As Action(Of Form) = Nothing) As List(Of String)
+    Friend Function RunInWindow(fnJob As Action(Of frmBatchConvert), Optional fnDialog As Action(Of Form) = Nothing) As List(Of String)
         Dim blnStarted = False
         Directory.CreateDirectory(strOut)
         colPSTs = New Dictionary(Of String, String)
@@ -204,7 +204,7 @@ Public Class PstTests
     End Function
 
     ''' <summary>Fills a save dialog (fSaveAsPdfPst or fSaveAsPdfEmails) and presses Convert.</summary>
-    Private Sub Convert(d As Form, intType As Integer, strOption As String)
+    Friend Sub Convert(d As Form, intType As Integer, strOption As String)
         If Not (TypeOf d Is fSaveAsPdfPst OrElse TypeOf d Is fSaveAsPdfEmails) Then Return
         Dim fnCtl = Function(strName As String) d.GetType().GetProperty(strName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(d)
         fnCtl("tbDestinationFolder").Text = strOut

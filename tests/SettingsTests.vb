@@ -172,37 +172,71 @@ Public Class SettingsTests
     End Sub
 
     ''' <summary>
+    ''' Makes a template with the New button of the settings window's watermark (3) or security (4)
+    ''' tab; with blnDefault it is chosen as that tab's default before saving.
+    ''' </summary>
+    Private Shared Sub NewTemplate(intTab As Integer, blnDefault As Boolean)
+        Dim intStep = 0
+        Dim lstErrors = RunWithForms(Sub() subShowSettings(intTab),
+            Sub(f)
+                Dim s = TryCast(f, fSettings), w = TryCast(f, frmWatermark), c = TryCast(f, frmSecurity)
+                If s IsNot Nothing And intStep = 0 Then
+                    intStep = 1 : f.BeginInvoke(New MethodInvoker(AddressOf If(intTab = 3, s.cbNewWatermark, s.cbNewSecurity).PerformClick))
+                ElseIf w IsNot Nothing And intStep = 1 Then
+                    w.tbTemplateName.Text = "Draft" : w.tbTexts.Text = "DRAFT"
+                    intStep = 2 : w.cmdSave.PerformClick()
+                ElseIf c IsNot Nothing And intStep = 1 Then
+                    c.tbTemplateName.Text = "Locked" : c.tbOpenPassword.Text = "open1"
+                    intStep = 2 : c.cmdSave.PerformClick()
+                ElseIf s IsNot Nothing And intStep = 2 Then
+                    s.cboTemplatesWatermark.Text = If(intTab = 3 And blnDefault, "Draft", s.cboTemplatesWatermark.Text)
+                    s.cboTemplatesSecurity.Text = If(intTab = 4 And blnDefault, "Locked", s.cboTemplatesSecurity.Text)
+                    intStep = 3 : s.cmdSave.PerformClick()
+                End If
+            End Sub)
+        Assert.Empty(lstErrors)
+    End Sub
+
+    ''' <summary>
     ''' New watermark and security templates made from their tabs are stored and can be chosen as
     ''' the defaults.
     ''' </summary>
     <Fact>
     Public Sub WatermarkAndSecurityTemplates_NewFromTheirTabs_AreStoredAsDefaults()
         ReadStoredSettings()
-        For Each intTab In {3, 4}
-            Dim intStep = 0
-            Dim lstErrors = RunWithForms(Sub() subShowSettings(intTab),
-                Sub(f)
-                    Dim s = TryCast(f, fSettings), w = TryCast(f, frmWatermark), c = TryCast(f, frmSecurity)
-                    If s IsNot Nothing And intStep = 0 Then
-                        intStep = 1 : f.BeginInvoke(New MethodInvoker(AddressOf If(intTab = 3, s.cbNewWatermark, s.cbNewSecurity).PerformClick))
-                    ElseIf w IsNot Nothing And intStep = 1 Then
-                        w.tbTemplateName.Text = "Draft" : w.tbTexts.Text = "DRAFT"
-                        intStep = 2 : w.cmdSave.PerformClick()
-                    ElseIf c IsNot Nothing And intStep = 1 Then
-                        c.tbTemplateName.Text = "Locked" : c.tbOpenPassword.Text = "open1"
-                        intStep = 2 : c.cmdSave.PerformClick()
-                    ElseIf s IsNot Nothing And intStep = 2 Then
-                        s.cboTemplatesWatermark.Text = If(intTab = 3, "Draft", s.cboTemplatesWatermark.Text)
-                        s.cboTemplatesSecurity.Text = If(intTab = 4, "Locked", s.cboTemplatesSecurity.Text)
-                        intStep = 3 : s.cmdSave.PerformClick()
-                    End If
-                End Sub)
-            Assert.Empty(lstErrors)
-        Next
+        NewTemplate(3, True)
+        NewTemplate(4, True)
         ReadStoredSettings()
         Assert.Equal("DRAFT", objGlobalSettings.Watermarks.dicList("Draft").watermarkText(0))
         Assert.Equal("open1", objGlobalSettings.Securitys.dicList("Locked").strOpenPassword)
         Assert.Equal("Draft|Locked", objGlobalSettings.DefaultTemplateWatermark & "|" & objGlobalSettings.DefaultTemplateSecurity)
+    End Sub
+
+    ''' <summary>
+    ''' A new watermark template is listed in the batch run's save dialog and, picked there, is
+    ''' drawn on the PDFs the run produces.
+    ''' </summary>
+    <Fact>
+    Public Sub NewWatermarkTemplate_IsListedInTheBatchDialog_AndDrawnOnItsPdfs()
+        ReadStoredSettings()
+        NewTemplate(3, False)
+        Dim p As New PstTests, strStore = p.MakeStore("Marked")
+        Dim blnListed = False
+        Assert.Empty(p.RunInWindow(Sub(b)
+                                       PstTests.CallPrivate(b, "LoadPST", strStore)
+                                       b.lblAccountsList.Checked = True
+                                       PstTests.CallPrivate(b, "cmdStartBatchConversionToPdf_Click", Nothing, EventArgs.Empty)
+                                   End Sub,
+                                   Sub(d)
+                                       Dim s = TryCast(d, fSaveAsPdfPst)
+                                       If s Is Nothing Then Return
+                                       blnListed = s.cboTemplatesWatermark1.Items.Contains("Draft")
+                                       s.cboTemplatesWatermark1.SelectedItem = "Draft"
+                                       p.Convert(d, 0, "optNone")
+                                   End Sub))
+        Assert.True(blnListed)
+        Dim strPdf = Directory.GetFiles(Path.Combine(p.strOut, "Marked", "Inbox")).First()
+        Assert.Contains("DRAFT", PdfTests.Tool("pdftotext", "-raw """ & strPdf & """ -").Replace(vbLf, ""))
     End Sub
 
     ''' <summary>A stored template with out-of-range numbers opens in the editor without an error.</summary>
