@@ -28,20 +28,6 @@ Public Class DocumentEmailTests
         Return Path.Combine(strDir, strName)
     End Function
 
-    ''' <summary>Content streams of all pages as 8-bit text, glyph-id strings read back through the fonts' ToUnicode maps.</summary>
-    Private Shared Function PdfText(strPdf As String) As String
-        Dim objPdf = PdfReader.Open(strPdf, PdfDocumentOpenMode.Import)
-        Dim objEnc = Text.Encoding.GetEncoding(1252)
-        Dim dicMap As New Dictionary(Of String, String)
-        For Each objDict In objPdf.Internals.GetAllObjects().OfType(Of PdfSharp.Pdf.PdfDictionary)().Where(Function(d) d.Stream IsNot Nothing)
-            For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(objEnc.GetString(objDict.Stream.UnfilteredValue), "<(\w{4})><\w{4}><(\w{4})>")
-                dicMap(m.Groups(1).Value) = ChrW(Convert.ToInt32(m.Groups(2).Value, 16))
-            Next
-        Next
-        Dim strContent = String.Join("", objPdf.Pages.Cast(Of PdfSharp.Pdf.PdfPage).Select(Function(p) objEnc.GetString(p.Contents.CreateSingleContent().Stream.UnfilteredValue)))
-        Return Text.RegularExpressions.Regex.Replace(strContent, "<((?:\w{4})+)>", Function(m) String.Concat(Enumerable.Range(0, m.Groups(1).Length \ 4).Select(Function(i) If(dicMap.ContainsKey(m.Groups(1).Value.Substring(i * 4, 4)), dicMap(m.Groups(1).Value.Substring(i * 4, 4)), "?"))))
-    End Function
-
     Private Sub MakeDocx(strPath As String)
         Using wd = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Create(strPath, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
             wd.AddMainDocumentPart().Document = New W.Document(New W.Body(New W.Paragraph(New W.Run(New W.Text("Marker docx"))),
