@@ -42,6 +42,7 @@ Partial Class frmFilters
         '
         'lblKeywords
         '
+        Me.lblKeywords.AutoSize = True
         Me.lblKeywords.Location = New System.Drawing.Point(12, 15)
         Me.lblKeywords.Name = "lblKeywords"
         Me.lblKeywords.Size = New System.Drawing.Size(90, 13)
@@ -56,6 +57,7 @@ Partial Class frmFilters
         '
         'lblIn
         '
+        Me.lblIn.AutoSize = True
         Me.lblIn.Location = New System.Drawing.Point(12, 42)
         Me.lblIn.Name = "lblIn"
         Me.lblIn.Size = New System.Drawing.Size(90, 13)
@@ -71,6 +73,7 @@ Partial Class frmFilters
         '
         'lblFrom
         '
+        Me.lblFrom.AutoSize = True
         Me.lblFrom.Location = New System.Drawing.Point(12, 70)
         Me.lblFrom.Name = "lblFrom"
         Me.lblFrom.Size = New System.Drawing.Size(90, 13)
@@ -85,6 +88,7 @@ Partial Class frmFilters
         '
         'lblTo
         '
+        Me.lblTo.AutoSize = True
         Me.lblTo.Location = New System.Drawing.Point(12, 97)
         Me.lblTo.Name = "lblTo"
         Me.lblTo.Size = New System.Drawing.Size(90, 13)
@@ -99,6 +103,7 @@ Partial Class frmFilters
         '
         'lblTime
         '
+        Me.lblTime.AutoSize = True
         Me.lblTime.Location = New System.Drawing.Point(12, 124)
         Me.lblTime.Name = "lblTime"
         Me.lblTime.Size = New System.Drawing.Size(90, 13)

@@ -161,34 +161,35 @@ L0:
 110:    Return False
     End Function
     ''' <summary>
-    ''' Maps the stored choice 0 to 9 to a paper type. Any other value, including negatives, gives
-    ''' Royal.
+    ''' Maps the stored choice 0 to 9, the position in the paper lists of the save dialogs and
+    ''' Settings (Letter, Legal, A2, A3, A4, A5, A6, B4, B5, Tabloid - 11x17), to a paper type.
+    ''' Any other value, including negatives, gives Royal.
     ''' </summary>
     Public Function GetPdfPageSize_GemBoxLib(ByVal intPaperSize As Integer) As GemBox.Document.PaperType
 10:     On Error GoTo L0
 
 20:     Dim lSize As GemBox.Document.PaperType
 30:     Select Case intPaperSize
-            Case 0 ' A4
-40:             lSize = GemBox.Document.PaperType.A4
-50:         Case 1 ' Letter
-60:             lSize = GemBox.Document.PaperType.Letter
-70:         Case 2 ' Small_Paperback
-80:             lSize = GemBox.Document.PaperType.SmallPaperback
-90:         Case 3 ' Large_Paperback
-100:            lSize = GemBox.Document.PaperType.LargePaperback
-110:        Case 4 ' Royal
-120:            lSize = GemBox.Document.PaperType.Royal
-130:        Case 5 ' Demy
-140:            lSize = GemBox.Document.PaperType.Demy
-150:        Case 6 ' Elephant
-160:            lSize = GemBox.Document.PaperType.Elephant
-170:        Case 7 ' Medium
-180:            lSize = GemBox.Document.PaperType.Medium
-190:        Case 8 ' Presentation
-200:            lSize = GemBox.Document.PaperType.Presentation
-210:        Case 9 ' Super_B
-220:            lSize = GemBox.Document.PaperType.SuperB
+            Case 0 ' Letter
+40:             lSize = GemBox.Document.PaperType.Letter
+50:         Case 1 ' Legal
+60:             lSize = GemBox.Document.PaperType.Legal
+70:         Case 2 ' A2
+80:             lSize = GemBox.Document.PaperType.A2
+90:         Case 3 ' A3
+100:            lSize = GemBox.Document.PaperType.A3
+110:        Case 4 ' A4
+120:            lSize = GemBox.Document.PaperType.A4
+130:        Case 5 ' A5
+140:            lSize = GemBox.Document.PaperType.A5
+150:        Case 6 ' A6
+160:            lSize = GemBox.Document.PaperType.A6
+170:        Case 7 ' B4
+180:            lSize = GemBox.Document.PaperType.B4
+190:        Case 8 ' B5
+200:            lSize = GemBox.Document.PaperType.B5
+210:        Case 9 ' Tabloid - 11x17
+220:            lSize = GemBox.Document.PaperType.Paper11x17
 230:        Case Else
 240:            lSize = GemBox.Document.PaperType.Royal
 250:    End Select

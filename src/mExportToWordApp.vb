@@ -630,7 +630,11 @@ L0:
             DestinationFile = GetTempFile(GetFileNameWithoutExtension(strFileName) & "_" & GenerateRandomString(10) & ".pdf")
         End If
 
-        If IsSupportedSourceFileFormat(strFileName) Then
+        ' An exempted extension is not converted; it is embedded as it is when the setting asks for it.
+        If IsExemptedFileFormat(strFileName) Then
+            If CBool(objGlobalSettings.intEmbedExemptedAttachmentsToPdf) Then AddUnsupportedFileToDictionary(strSourceFile, strFilteredAttachmentName)
+            DestinationFile = ""
+        ElseIf IsSupportedSourceFileFormat(strFileName) Then
             If IsPdfFile(strFileName) = False Then
                 ' The GemBox checks come before the Office application checks, so a format both
                 ' claim is converted with GemBox.
@@ -782,7 +786,10 @@ L0:
             strChildFileName = GetAttachmentNameFormat(strParentFileName, strFileName)
         End If
 
-        If IsSupportedSourceFileFormat(strFileName) Then
+        If IsExemptedFileFormat(strFileName) Then
+            If CBool(objGlobalSettings.intEmbedExemptedAttachmentsToPdf) Then AddUnsupportedFileToDictionary(strSourceFile, strChildFileName)
+            DestinationFile = ""
+        ElseIf IsSupportedSourceFileFormat(strFileName) Then
             If IsPdfFile(strFileName) = False Then
                 If IsGemBoxDocumentDocs(strFileName) Then
                     'Pst2Pdf Issue 29473- GemBox support document format .epub

@@ -14,7 +14,7 @@ Public Class DocumentEmailTests
         Directory.CreateDirectory(strDir)
         objGlobalSettings = New cSettings With {.IncludeCC = 1, .IncludeBCC = 1, .intPrintFileNameInHeader = 1}
         selectedOverwritePageSetup = 1
-        selectedPaperSize = 1
+        selectedPaperSize = 0
         selectedPaperOrientation = 1
     End Sub
 
@@ -59,6 +59,24 @@ Public Class DocumentEmailTests
         Assert.Contains("Marker", strText)
         Assert.Contains(LCase(strName), strText)
         If strName.EndsWith("docx") Then Assert.Contains("CellTwo", strText)
+    End Sub
+
+    ''' <summary>
+    ''' The override's paper is the position in the save dialogs' list, on an HTML email page and on an
+    ''' attachment page alike: 4 is A4, 1 is Legal.
+    ''' </summary>
+    <Fact>
+    Public Sub OverridePaperIsTheSaveDialogsListPosition()
+        selectedPaperOrientation = 0
+        File.WriteAllText(InDir("page.html"), "<p>Marker</p>")
+        File.WriteAllText(InDir("mail.eml"), "From: a@example.com" & vbCrLf & "Subject: S" & vbCrLf & "Content-Type: text/html" & vbCrLf & vbCrLf & "<p>Body</p>" & vbCrLf)
+        For Each arrCase In {({4, 595, 842}), ({1, 612, 1008})}
+            selectedPaperSize = arrCase(0)
+            For Each strSource In {"page.html", "mail.eml"}
+                Dim objPage = PdfReader.Open(ConvertFileToPdf(InDir(strSource), InDir(strSource & arrCase(0) & ".pdf")), PdfDocumentOpenMode.Import).Pages(0)
+                Assert.Equal({arrCase(1), arrCase(2)}, {CInt(objPage.Width.Point), CInt(objPage.Height.Point)})
+            Next
+        Next
     End Sub
 
     ''' <summary>A picture wider than the page is shrunk to the width inside the 60-point margins.</summary>

@@ -34,7 +34,7 @@ Public Class PstTests
         Return strPath
     End Function
 
-    Private Shared Sub AddMail(objZip As ZipArchive, strEntry As String, strFrom As String, strTo As String, strSubject As String, strDate As String, Optional strBody As String = "Hello", Optional strAttachment As String = "")
+    Friend Shared Sub AddMail(objZip As ZipArchive, strEntry As String, strFrom As String, strTo As String, strSubject As String, strDate As String, Optional strBody As String = "Hello", Optional strAttachment As String = "")
         Using w As New StreamWriter(objZip.CreateEntry(strEntry).Open())
             w.Write("From: " & strFrom & vbCrLf & "To: " & strTo & vbCrLf & "Subject: " & strSubject & vbCrLf &
                     "Date: " & strDate & ":00 " & Date.Now.ToString("zzz").Replace(":", "") & vbCrLf)
@@ -193,7 +193,7 @@ Public Class PstTests
     ''' Opens arrStores in the window, checks all folders and starts the batch conversion; its
     ''' options dialog gets PDF type intType and the radio button strOption.
     ''' </summary>
-    Private Function RunBatch(intType As Integer, strOption As String, ParamArray arrStores As String()) As List(Of String)
+    Friend Function RunBatch(intType As Integer, strOption As String, ParamArray arrStores As String()) As List(Of String)
         Return RunInWindow(Sub(b)
                                For Each strStore In arrStores
                                    CallPrivate(b, "LoadPST", strStore)

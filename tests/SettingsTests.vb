@@ -129,6 +129,31 @@ Public Class SettingsTests
     End Sub
 
     ''' <summary>
+    ''' With "txt" exempted, a text attachment gets no PDF while a .log one does; with the embed
+    ''' setting on, "combine email and attachments" embeds the text file in the email's PDF instead.
+    ''' </summary>
+    <Fact>
+    Public Sub ExemptedAttachment_IsNotConverted_AndEmbeddedWhenSet()
+        WriteSettingToRegistry("", "AttachmentExtensions", "txt")
+        Dim p As New PstTests, strStore = Path.Combine(Path.GetTempPath(), "Exempt" & Guid.NewGuid().ToString("N") & ".pst")
+        Using objZip = IO.Compression.ZipFile.Open(strStore, IO.Compression.ZipArchiveMode.Create)
+            PstTests.AddMail(objZip, "Inbox/a.eml", "Alice <alice@x.com>", "Bob <bob@y.com>", "First", "05 Mar 2024 12:00", "Hello", "notes.txt")
+            PstTests.AddMail(objZip, "Inbox/b.eml", "Alice <alice@x.com>", "Bob <bob@y.com>", "Second", "06 Mar 2024 12:00", "Hello", "b.log")
+        End Using
+        Dim strInbox = Path.Combine(p.strOut, Path.GetFileNameWithoutExtension(strStore), "Inbox")
+        For Each arrCase In {({"0", "optAttachmentToPdf"}), ({"-1", "optCombineEmailAndAttachmentsToOnePdf"})}
+            WriteSettingToRegistry("", "intEmbedExemptedAttachmentsToPdf", arrCase(0))
+            If Directory.Exists(p.strOut) Then Directory.Delete(p.strOut, True)
+            Assert.Empty(p.RunBatch(0, arrCase(1), strStore))
+            Dim strFirst = Path.Combine(strInbox, "2024-03-05-12-00-00-First"), strSecond = Path.Combine(strInbox, "2024-03-06-12-00-00-Second")
+            Assert.False(File.Exists(strFirst & "---notes.txt.pdf"))
+            Assert.Equal(arrCase(0) = "-1", PdfTests.Tool("pdfdetach", "-list """ & strFirst & ".pdf""").Contains("notes.txt"))
+            Assert.Equal(1, PdfSharp.Pdf.IO.PdfReader.Open(strFirst & ".pdf", PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).PageCount)
+            Assert.True(If(arrCase(0) = "0", File.Exists(strSecond & "---b.log.pdf"), PdfSharp.Pdf.IO.PdfReader.Open(strSecond & ".pdf", PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).PageCount = 2))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' New, Edit, Remove and the default Bates template, through the settings window's Bates tab
     ''' as the save dialogs' customize button opens it.
     ''' </summary>

@@ -6,14 +6,15 @@ Namespace GemBox.Document
     Public Enum PaperType
         A4
         Letter
-        SmallPaperback
-        LargePaperback
         Royal
-        Demy
-        Elephant
-        Medium
-        Presentation
-        SuperB
+        Legal
+        A2
+        A3
+        A5
+        A6
+        B4
+        B5
+        Paper11x17
     End Enum
 
     Public Enum Orientation
@@ -59,30 +60,31 @@ Namespace GemBox.Document
 
         Public ReadOnly Property PageWidth As Double
             Get
-                Dim sz = GetPaperSize()
+                Dim sz = GetPaperSize(PaperType)
                 Return If(Orientation = Orientation.Landscape, sz.Height, sz.Width)
             End Get
         End Property
 
         Public ReadOnly Property PageHeight As Double
             Get
-                Dim sz = GetPaperSize()
+                Dim sz = GetPaperSize(PaperType)
                 Return If(Orientation = Orientation.Landscape, sz.Width, sz.Height)
             End Get
         End Property
 
-        ''' <summary>Portrait size of the paper in points (72 per inch).</summary>
-        Private Function GetPaperSize() As PdfSharp.Drawing.XSize
-            Select Case PaperType
+        ''' <summary>Portrait size of a paper in points (72 per inch); B4 is JIS, B5 ISO.</summary>
+        Friend Shared Function GetPaperSize(ByVal type As PaperType) As PdfSharp.Drawing.XSize
+            Select Case type
                 Case PaperType.Letter : Return PdfSharp.PageSizeConverter.ToSize(PdfSharp.PageSize.Letter)
                 Case PaperType.Royal : Return PdfSharp.PageSizeConverter.ToSize(PdfSharp.PageSize.Royal)
-                Case PaperType.Demy : Return PdfSharp.PageSizeConverter.ToSize(PdfSharp.PageSize.Demy)
-                Case PaperType.Elephant : Return PdfSharp.PageSizeConverter.ToSize(PdfSharp.PageSize.Elephant)
-                Case PaperType.Medium : Return PdfSharp.PageSizeConverter.ToSize(PdfSharp.PageSize.Medium)
-                Case PaperType.SmallPaperback : Return New PdfSharp.Drawing.XSize(4.25 * 72, 6.87 * 72)
-                Case PaperType.LargePaperback : Return New PdfSharp.Drawing.XSize(5.06 * 72, 7.81 * 72)
-                Case PaperType.Presentation : Return New PdfSharp.Drawing.XSize(10 * 72, 7.5 * 72)
-                Case PaperType.SuperB : Return New PdfSharp.Drawing.XSize(13 * 72, 19 * 72)
+                Case PaperType.Legal : Return PdfSharp.PageSizeConverter.ToSize(PdfSharp.PageSize.Legal)
+                Case PaperType.A2 : Return PdfSharp.PageSizeConverter.ToSize(PdfSharp.PageSize.A2)
+                Case PaperType.A3 : Return PdfSharp.PageSizeConverter.ToSize(PdfSharp.PageSize.A3)
+                Case PaperType.A5 : Return PdfSharp.PageSizeConverter.ToSize(PdfSharp.PageSize.A5)
+                Case PaperType.A6 : Return New PdfSharp.Drawing.XSize(105 * 72 / 25.4, 148 * 72 / 25.4)
+                Case PaperType.B4 : Return New PdfSharp.Drawing.XSize(257 * 72 / 25.4, 364 * 72 / 25.4)
+                Case PaperType.B5 : Return New PdfSharp.Drawing.XSize(176 * 72 / 25.4, 250 * 72 / 25.4)
+                Case PaperType.Paper11x17 : Return New PdfSharp.Drawing.XSize(11 * 72, 17 * 72)
                 Case Else : Return PdfSharp.PageSizeConverter.ToSize(PdfSharp.PageSize.A4)
             End Select
         End Function

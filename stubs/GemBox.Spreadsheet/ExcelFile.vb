@@ -43,8 +43,8 @@ Namespace GemBox.Spreadsheet
         Public Property VerticalCentered As Boolean
         Public Property PrintHeadings As Boolean
         Public Property PrintGridlines As Boolean
-        ''' <summary>Receives a GemBox.Document PaperType; read by its name.</summary>
-        Public Property PaperType As Object
+        ''' <summary>Receives a GemBox.Document PaperType.</summary>
+        Public Property PaperType As GemBox.Document.PaperType = GemBox.Document.PaperType.A4
         Public Property Portrait As Boolean = True
         Public Property FitToPage As Boolean
         Public Property FitWorksheetWidthToPages As Integer
@@ -143,21 +143,6 @@ Namespace GemBox.Spreadsheet
             Return s
         End Function
 
-        ''' <summary>Page size in points for a paper type name; A4 when unknown.</summary>
-        Private Shared Function PaperSize(ByVal paperType As Object) As XSize
-            Select Case If(paperType Is Nothing, "", paperType.ToString())
-                Case "Letter" : Return New XSize(612, 792)
-                Case "SmallPaperback" : Return New XSize(306, 495)
-                Case "LargePaperback", "Demy" : Return New XSize(396, 612)
-                Case "Royal" : Return New XSize(442, 663)
-                Case "Medium" : Return New XSize(414, 630)
-                Case "Elephant" : Return New XSize(504, 720)
-                Case "Presentation" : Return New XSize(540, 720)
-                Case "SuperB" : Return New XSize(936, 1368)
-                Case Else : Return New XSize(595, 842)
-            End Select
-        End Function
-
         Private Shared Sub SheetToPages(ByVal doc As PdfDocument, ByVal ws As ExcelWorksheet)
             Dim rows = ws.Rows.Select(Function(r) r.Reverse().SkipWhile(Function(c) String.IsNullOrEmpty(c)).Reverse().ToArray()).ToList()
             While rows.Count > 0 AndAlso rows(rows.Count - 1).Length = 0
@@ -181,7 +166,7 @@ Namespace GemBox.Spreadsheet
             For c = 0 To cols - 1
                 widths(c) = Math.Max(widths(c), 20)
             Next
-            Dim size = PaperSize(po.PaperType)
+            Dim size = GemBox.Document.PageSetup.GetPaperSize(po.PaperType)
             If Not po.Portrait Then size = New XSize(size.Height, size.Width)
             Dim availW = size.Width - 2 * margin, availH = size.Height - 2 * margin
             Dim tableW = headW + widths.Sum()

@@ -86,7 +86,7 @@ Namespace Microsoft.Office.Interop.Excel
             For i = 0 To Book.Worksheets.Count - 1
                 Dim ps = Worksheets(i).PageSetup, po = Book.Worksheets(i).PrintOptions
                 po.Portrait = ps.Orientation <> 2
-                po.PaperType = If(ps.PaperSize = 1, "Letter", "A4")
+                po.PaperType = If(ps.PaperSize = 1, GemBox.Document.PaperType.Letter, GemBox.Document.PaperType.A4)
                 po.HorizontalCentered = ps.CenterHorizontally
                 po.VerticalCentered = ps.CenterVertically
                 po.PrintHeadings = ps.PrintHeadings
