@@ -134,6 +134,28 @@ Public Class DocumentEmailTests
         Assert.DoesNotContain("logo.png", strText)
     End Sub
 
+    ''' <summary>Palette pictures inline in an .eml, a GIF and an 8-bit PNG, are both drawn in the body.</summary>
+    <Fact>
+    Public Sub EmlPalettePicturesAreDrawn()
+        Dim strParts = ""
+        For Each objType In {Tuple.Create("gif", Drawing.Imaging.ImageFormat.Gif), Tuple.Create("png", Drawing.Imaging.ImageFormat.Png)}
+            Using objBitmap As New Drawing.Bitmap(40, 30, Drawing.Imaging.PixelFormat.Format8bppIndexed), ms As New MemoryStream
+                objBitmap.Save(ms, objType.Item2)
+                strParts &= "--XX" & vbCrLf & "Content-Type: image/" & objType.Item1 & vbCrLf & "Content-ID: <" & objType.Item1 & ">" & vbCrLf &
+                    "Content-Transfer-Encoding: base64" & vbCrLf & vbCrLf & Convert.ToBase64String(ms.ToArray()) & vbCrLf
+            End Using
+        Next
+        File.WriteAllText(InDir("pal.eml"), "From: Dan <dan@example.com>" & vbCrLf & "Subject: Palette" & vbCrLf & "MIME-Version: 1.0" & vbCrLf &
+            "Content-Type: multipart/related; boundary=XX" & vbCrLf & vbCrLf & "--XX" & vbCrLf & "Content-Type: text/html" & vbCrLf & vbCrLf &
+            "<img src=""cid:gif""><img src=""cid:png"">" & vbCrLf & strParts & "--XX--" & vbCrLf)
+        Dim objDocument As New GemBox.Document.DocumentModel
+
+        LoadBody(GemBox.Email.MailMessage.Load(InDir("pal.eml")), objDocument, "pal.eml")
+        objDocument.Save(InDir("pal.pdf"), New GemBox.Document.PdfSaveOptions)
+
+        Assert.Equal(2, Text.RegularExpressions.Regex.Matches(PdfTests.Tool("pdfimages", "-list """ & InDir("pal.pdf") & """"), " image +40 +30 ").Count)
+    End Sub
+
     ''' <summary>Files that are not emails (text without message headers, a missing file) are not taken for .eml.</summary>
     <Fact>
     Public Sub NonEmailFileIsNotEml()

@@ -1,6 +1,6 @@
 ' Part of the GemBox.Document stand-in (see DocumentModel.vb): finds the pictures of the HTML and renders the HTML
 ' to PDF. It hands the layout to HtmlRenderer.PdfSharp 1.5.1-beta1 (PdfGenerator) and draws the header/footer
-' text with PDFsharp 1.50.4000-beta3b.
+' text with PDFsharp 1.50.4000-beta3b. Pictures go to it through StubSupport.PdfPictures (palette ones redrawn).
 Imports System.Text.RegularExpressions
 Imports PdfSharp.Drawing
 
@@ -29,23 +29,23 @@ Namespace GemBox.Document
             Dim dblW, dblH As Double
             If Double.TryParse(GetAttribute(strTag, "width"), dblW) AndAlso Double.TryParse(GetAttribute(strTag, "height"), dblH) Then Return New Size(dblW, dblH)
             Try
-                Using img = LoadImage(document.BaseFolder, Net.WebUtility.HtmlDecode(GetAttribute(strTag, "src")))
-                    If img IsNot Nothing Then Return New Size(img.Width, img.Height)
-                End Using
+                Dim bytData = LoadImageBytes(document.BaseFolder, Net.WebUtility.HtmlDecode(GetAttribute(strTag, "src")))
+                If bytData IsNot Nothing Then
+                    Using img = Drawing.Image.FromStream(New IO.MemoryStream(bytData))
+                        Return New Size(img.Width, img.Height)
+                    End Using
+                End If
             Catch
             End Try
             Return New Size(0, 0)
         End Function
 
-        ''' <summary>A data URI, an absolute or file: path, or a path relative to the document's folder; Nothing when none of these.</summary>
-        Private Function LoadImage(ByVal strBase As String, ByVal strSrc As String) As Drawing.Image
-            If strSrc.StartsWith("data:", StringComparison.OrdinalIgnoreCase) Then
-                Dim bytData = Convert.FromBase64String(strSrc.Substring(strSrc.IndexOf(","c) + 1))
-                Return Drawing.Image.FromStream(New IO.MemoryStream(bytData))
-            End If
+        ''' <summary>The bytes of a data URI, an absolute or file: path, or a path relative to the document's folder; Nothing when none of these.</summary>
+        Private Function LoadImageBytes(ByVal strBase As String, ByVal strSrc As String) As Byte()
+            If strSrc.StartsWith("data:", StringComparison.OrdinalIgnoreCase) Then Return Convert.FromBase64String(strSrc.Substring(strSrc.IndexOf(","c) + 1))
             Dim strFile = FindImageFile(strBase, strSrc)
             If strFile = "" Then Return Nothing
-            Return Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(strFile)))
+            Return IO.File.ReadAllBytes(strFile)
         End Function
 
         Private Function FindImageFile(ByVal strBase As String, ByVal strSrc As String) As String
@@ -86,8 +86,8 @@ Namespace GemBox.Document
             Dim strBase = document.BaseFolder
             Dim pdf = TheArtOfDev.HtmlRenderer.PdfSharp.PdfGenerator.GeneratePdf(ApplyPictureSizes(document), objConfig, Nothing, Nothing,
                 Sub(sender, e)
-                    Dim strFile = FindImageFile(strBase, e.Src)
-                    If strFile <> "" Then e.Callback(XImage.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(strFile))))
+                    Dim bytData = LoadImageBytes(strBase, e.Src)
+                    If bytData IsNot Nothing Then e.Callback(StubSupport.PdfPictures.ToXImage(bytData))
                 End Sub)
             If pdf.PageCount = 0 Then pdf.AddPage()
 

@@ -309,7 +309,7 @@ Namespace GemBox.Pdf.Content
         End Function
 
         Public Shared Function Load(path As String) As PdfImage
-            Return New PdfImage() With {.Image = XImage.FromFile(path)}
+            Return New PdfImage() With {.Image = StubSupport.PdfPictures.ToXImage(System.IO.File.ReadAllBytes(path))}
         End Function
 
         ''' <summary>
