@@ -232,6 +232,24 @@ Public Class PdfTests
     End Sub
 
     <Fact>
+    Public Sub EncryptedMerge_KeepsBookmarkTitlesAndEmbeddedFileNames()
+        objGlobalSettings.intAddBookmark = 1
+        objGlobalSettings.intAddPagesCountInBookmark = 1
+        blnMergeMailboxToOnePdf = True
+        Dim strNote = Path.Combine(strDir, "note.txt")
+        File.WriteAllText(strNote, "hello attachment")
+        dicPdfsList.Add("a", New mPDF.cPdf With {.PdfPath = MakePdf("a.pdf"), .pdfBookmark = "Box.folder---Inbox.folder---Quarterly report"})
+        dicFilesToBeEmbeddedToPdf.Add(strNote, "")
+        Dim strOut = PerformPDFMerger(Path.Combine(strDir, "out.pdf"))
+        Assert.True(EmbedUnsupportedFilesToPdf(strOut))
+        PDFSecurity = New cSecurity With {.blnOpenPassword = True, .strOpenPassword = "pw1"}
+        Stamp(strOut)
+        Assert.Contains("1: note.txt", Tool("pdfdetach", "-upw pw1 -list """ & strOut & """"))
+        Dim objInbox = PdfReader.Open(strOut, "pw1", PdfDocumentOpenMode.Import).Outlines.Single().Outlines.Single()
+        Assert.Equal({"Inbox", "Quarterly report"}, {objInbox.Title, objInbox.Outlines.Single().Title})
+    End Sub
+
+    <Fact>
     Public Sub WrongPassword_PromptsAgain_AndCancelFailsTheLoad()
         Dim strLocked = MakeEncryptedPdf("locked.pdf", "pw1")
         Dim intPrompts = 0

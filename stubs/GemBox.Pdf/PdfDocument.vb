@@ -282,13 +282,14 @@ Namespace GemBox.Pdf
         End Function
 
         ''' <summary>
-        ''' Renders the recorded drawing and writes the embedded files name tree.
+        ''' Renders the recorded drawing, writes the embedded files name tree and the outline titles.
         ''' </summary>
         Friend Sub Flush()
             For Each p In Pages.Items
                 p.Render()
             Next
             If _objEmbeddedFiles IsNot Nothing Then _objEmbeddedFiles.WriteNameTree()
+            PdfOutlineCollection.WriteTitles(Doc.Outlines)
             ' PDFsharp writes an empty outline tree that it cannot read back, so none is written.
             If Doc.Outlines.Count = 0 Then Doc.Internals.Catalog.Elements.Remove("/Outlines")
         End Sub

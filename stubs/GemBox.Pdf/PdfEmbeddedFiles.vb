@@ -118,7 +118,7 @@ Namespace GemBox.Pdf
             End Get
             Set(value As String)
                 Spec.Elements("/F") = New PS.PdfString(value)
-                Spec.Elements("/UF") = New PS.PdfString(value, PS.PdfStringEncoding.Unicode)
+                Spec.Elements("/UF") = New PS.PdfString(value)
             End Set
         End Property
 
@@ -128,7 +128,7 @@ Namespace GemBox.Pdf
                 Return Spec.Elements.GetString("/Desc")
             End Get
             Set(value As String)
-                Spec.Elements("/Desc") = New PS.PdfString(value, PS.PdfStringEncoding.Unicode)
+                Spec.Elements("/Desc") = New PS.PdfString(value)
             End Set
         End Property
 

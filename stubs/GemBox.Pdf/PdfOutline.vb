@@ -1,5 +1,5 @@
 ' Stand-in for GemBox.Pdf outlines (bookmarks), handed on to PDFsharp's PdfOutline and
-' PdfOutlineCollection (Fit destinations, Opened = Not Closed).
+' PdfOutlineCollection (Fit destinations, Opened = Not Closed; titles written as plain strings at save).
 Imports PS = PdfSharp.Pdf
 
 Namespace GemBox.Pdf
@@ -36,6 +36,18 @@ Namespace GemBox.Pdf
             _coll.Insert(_coll.IndexOf(outline.Outline), o)
             Return New PdfOutline(o)
         End Function
+
+        ''' <summary>
+        ''' Sets every title again as a plain text string, as PDFsharp writes the document title: it writes
+        ''' an outline title (also one read from a file) as a Unicode string, whose FEFF mark it leaves
+        ''' outside the encryption, so an encrypted file's bookmarks would read as garbage.
+        ''' </summary>
+        Friend Shared Sub WriteTitles(coll As PS.PdfOutlineCollection)
+            For Each o In coll
+                o.Elements("/Title") = New PS.PdfString(o.Title)
+                If o.HasChildren Then WriteTitles(o.Outlines)
+            Next
+        End Sub
 
         Public Function GetEnumerator() As IEnumerator(Of PdfOutline) Implements IEnumerable(Of PdfOutline).GetEnumerator
             Return _coll.Select(Function(o) New PdfOutline(o)).GetEnumerator()
