@@ -131,7 +131,7 @@ Namespace GemBox.Presentation
                             tf.DrawString(item.Text, font, XBrushes.Black, box, XStringFormats.TopLeft)
                         Else
                             Try
-                                gfx.DrawImage(XImage.FromStream(New MemoryStream(item.Image)), box)
+                                gfx.DrawImage(StubSupport.PdfPictures.ToXImage(item.Image), box)
                             Catch ex As Exception
                                 gfx.DrawRectangle(XPens.Gray, box)
                             End Try
