@@ -1,10 +1,14 @@
 ' Stand-in for: Redemption RDOMail, RDOAddressEntry, RDOAttachments and RDOAttachment (a MAPI
 ' message of a store, its sender and attachments).
 ' Hands on to: MsgReader (parses the message's .eml bytes; a .msg entry is first turned into
-' .eml by MsgKit's Converter) and MsgKit (SaveAs olMSG writes a real .msg). SaveAs olHTML writes
-' the message as HTML with a header block (From, Sent, To, Cc, Subject, Attachments).
-' Every message has MessageClass "IPM.Note". ReceivedTime is the newest Received header's date
-' (else the Date header); CreationTime equals it; LastModificationTime is the archive entry's time.
+' .eml by MsgKit's Converter, and its MAPI properties are read with MsgReader's Storage.Message)
+' and MsgKit (SaveAs olMSG writes a real .msg). SaveAs olHTML writes the message as HTML with a
+' header block (a mail: From, Sent, To, Cc, Subject, Attachments).
+' MessageClass is the class a .msg holds (an .eml is "IPM.Note"); RDOPstStore makes appointments
+' and meeting items RDOAppointmentItem and tasks RDOTaskItem. ReceivedTime is the newest Received
+' header's date (else the Date header); CreationTime is the one a .msg holds, else ReceivedTime;
+' LastModificationTime is the archive entry's time. A property the .msg does not hold reads as
+' "", 0, False or an empty Date (Date.MinValue).
 Imports System.IO
 Imports System.Net
 Imports System.Text.RegularExpressions
@@ -20,17 +24,33 @@ Namespace Redemption
         Private ReadOnly blnIsMsg As Boolean
         Private ReadOnly dteEntryTime As Date
         Private objParsed As MsgReader.Mime.Message
+        ''' <summary>The MAPI properties of a .msg; empty for an .eml.</summary>
+        Friend ReadOnly Props As MsgProperties
 
         Public ReadOnly Property EntryID As String
         Public ReadOnly Property StoreID As String
 
-        Friend Sub New(strEntryID As String, strStoreID As String, arrData As Byte(), blnMsg As Boolean, dteTime As Date)
+        Friend Sub New(strEntryID As String, strStoreID As String, arrData As Byte(), blnMsg As Boolean, dteTime As Date, objProps As MsgProperties)
             EntryID = strEntryID
             StoreID = strStoreID
             arrBytes = arrData
             blnIsMsg = blnMsg
             dteEntryTime = dteTime
+            Props = objProps
+            MessageClass = If(Props.Text("001A") <> "", Props.Text("001A"), "IPM.Note")
         End Sub
+
+        ''' <summary>
+        ''' The message of a store entry, as the item type of its class: an appointment or meeting
+        ''' item (IPM.Appointment*, IPM.Schedule.Meeting*), a task (IPM.Task*) or a mail.
+        ''' </summary>
+        Friend Shared Function Create(strEntryID As String, strStoreID As String, arrData As Byte(), blnMsg As Boolean, dteTime As Date) As RDOMail
+            Dim objProps = If(blnMsg, New MsgProperties(arrData), New MsgProperties())
+            Dim strClass = UCase(objProps.Text("001A"))
+            If strClass.StartsWith("IPM.APPOINTMENT") OrElse strClass.StartsWith("IPM.SCHEDULE.MEETING") Then Return New RDOAppointmentItem(strEntryID, strStoreID, arrData, blnMsg, dteTime, objProps)
+            If strClass.StartsWith("IPM.TASK") Then Return New RDOTaskItem(strEntryID, strStoreID, arrData, blnMsg, dteTime, objProps)
+            Return New RDOMail(strEntryID, strStoreID, arrData, blnMsg, dteTime, objProps)
+        End Function
 
         Private ReadOnly Property Mime As MsgReader.Mime.Message
             Get
@@ -50,7 +70,7 @@ Namespace Redemption
             End Get
         End Property
 
-        Public ReadOnly Property MessageClass As String = "IPM.Note"
+        Public ReadOnly Property MessageClass As String
 
         Public ReadOnly Property Subject As String
             Get
@@ -125,6 +145,7 @@ Namespace Redemption
 
         Public ReadOnly Property CreationTime As Date
             Get
+                If Props.Has("3007") Then Return Props.Time("3007")
                 Return ReceivedTime
             End Get
         End Property
@@ -147,8 +168,37 @@ Namespace Redemption
             End Get
         End Property
 
-        Public ReadOnly Property Companies As String = ""
-        Public ReadOnly Property Mileage As String = ""
+        Public ReadOnly Property Companies As String
+            Get
+                Return Props.Text("8539")
+            End Get
+        End Property
+
+        Public ReadOnly Property Mileage As String
+            Get
+                Return Props.Text("8534")
+            End Get
+        End Property
+
+        Public ReadOnly Property BillingInformation As String
+            Get
+                Return Props.Text("8535")
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' 0 low, 1 normal, 2 high: a .msg's own value; an .eml's Importance header (normal without).
+        ''' </summary>
+        Public ReadOnly Property Importance As Integer
+            Get
+                If blnIsMsg Then Return CInt(Props.Number("0017"))
+                Select Case Mime.Headers.Importance
+                    Case Net.Mail.MailPriority.Low : Return 0
+                    Case Net.Mail.MailPriority.High : Return 2
+                    Case Else : Return 1
+                End Select
+            End Get
+        End Property
 
         ''' <summary>
         ''' The plain-text body, or the HTML body's text when the message has no text part.
@@ -198,16 +248,28 @@ Namespace Redemption
             End Select
         End Sub
 
+        ''' <summary>
+        ''' The labels and values of the header block above the body; an empty value gives no row.
+        ''' </summary>
+        Protected Overridable Function HeaderFields() As String(,)
+            Return {{"From", SenderName & If(SenderEmailAddress <> "", " <" & SenderEmailAddress & ">", "")},
+                    {"Sent", SentOn.ToString("F")}, {"To", [To]}, {"Cc", CC}, {"Subject", Subject}}
+        End Function
+
+        ''' <summary>A date as text in strFormat; an empty date (not held) gives "".</summary>
+        Protected Shared Function Shown(dte As Date, strFormat As String) As String
+            Return If(dte = Date.MinValue, "", dte.ToString(strFormat))
+        End Function
+
         Private Function HtmlWithHeader() As String
             Dim objHead As New Text.StringBuilder("<table>")
             Dim fnRow = Sub(strLabel As String, strValue As String)
                             If strValue <> "" Then objHead.Append("<tr><td><b>" & strLabel & ":</b></td><td>" & WebUtility.HtmlEncode(strValue) & "</td></tr>")
                         End Sub
-            fnRow("From", SenderName & If(SenderEmailAddress <> "", " <" & SenderEmailAddress & ">", ""))
-            fnRow("Sent", SentOn.ToString("F"))
-            fnRow("To", [To])
-            fnRow("Cc", CC)
-            fnRow("Subject", Subject)
+            Dim arrFields = HeaderFields()
+            For i = 0 To arrFields.GetUpperBound(0)
+                fnRow(arrFields(i, 0), arrFields(i, 1))
+            Next
             fnRow("Attachments", String.Join("; ", Mime.Attachments.Where(Function(p) String.IsNullOrEmpty(p.ContentId)).Select(Function(p) p.FileName)))
             objHead.Append("</table><hr>")
             Dim strHtml = HtmlBody
@@ -218,6 +280,87 @@ Namespace Redemption
 
         Private Shared Function Names(lstAddresses As IEnumerable(Of MsgReader.Mime.Header.RfcMailAddress)) As String
             Return String.Join("; ", lstAddresses.Select(Function(a) If(a.DisplayName <> "", a.DisplayName, a.Address)))
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' The MAPI properties of a .msg that the stand-in reads, by MsgReader's property id (the tag's
+    ''' id for a named property: "8208" for an appointment's location), read once when the store is
+    ''' opened; and the display names of its recipients by type (1 To, 2 Cc, 3 Bcc, 4 resource,
+    ''' 5 room). An .eml has none. A property that is not held reads as "", 0, False or Date.MinValue.
+    ''' </summary>
+    Friend Class MsgProperties
+        Private Shared ReadOnly arrIds As String() = {"001A", "0017", "0042", "3007", "8534", "8535", "8539",
+            "8205", "8208", "820D", "820E", "8213", "8217", "8223", "823B", "823C",
+            "8101", "8102", "8103", "8104", "8105", "810F", "8110", "8111", "811C", "811F", "8121", "8126", "8127", "8129", "812A", "853A"}
+        Private ReadOnly dicValues As New Dictionary(Of String, Object)
+        Private ReadOnly lstRecipients As New List(Of KeyValuePair(Of Integer, String))
+
+        Friend Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' Reads a .msg. One that MsgReader cannot open has no properties here (a mail); reading
+        ''' its message then raises the error, as before the store kept classes.
+        ''' </summary>
+        Friend Sub New(arrMsg As Byte())
+            Try
+                Using objIn As New MemoryStream(arrMsg), objMsg As New MsgReader.Outlook.Storage.Message(objIn)
+                    For Each strId In arrIds
+                        Dim objValue = objMsg.GetMapiProperty(strId)
+                        If objValue IsNot Nothing Then dicValues(strId) = objValue
+                    Next
+                    For Each objRecipient In objMsg.Recipients
+                        lstRecipients.Add(New KeyValuePair(Of Integer, String)(objRecipient.Type, If(objRecipient.DisplayName <> "", objRecipient.DisplayName, objRecipient.Email)))
+                    Next
+                End Using
+            Catch ex As Exception
+                dicValues.Clear()
+                lstRecipients.Clear()
+            End Try
+        End Sub
+
+        Friend Function Has(strId As String) As Boolean
+            Return dicValues.ContainsKey(strId)
+        End Function
+
+        ''' <summary>Text; a multi-valued property gives its values joined by "; ".</summary>
+        Friend Function Text(strId As String) As String
+            If Not Has(strId) Then Return ""
+            Dim objValue = dicValues(strId)
+            If TypeOf objValue Is String Then Return CStr(objValue)
+            If TypeOf objValue Is IEnumerable Then Return String.Join("; ", CType(objValue, IEnumerable).Cast(Of Object)())
+            Return CStr(objValue)
+        End Function
+
+        Friend Function Number(strId As String) As Double
+            Return If(Has(strId), CDbl(dicValues(strId)), 0)
+        End Function
+
+        Friend Function Flag(strId As String) As Boolean
+            Return Has(strId) AndAlso CBool(dicValues(strId))
+        End Function
+
+        ''' <summary>A time held in UTC, as local time.</summary>
+        Friend Function Time(strId As String) As Date
+            If Not Has(strId) Then Return Date.MinValue
+            Dim objValue = dicValues(strId)
+            If TypeOf objValue Is DateTimeOffset Then Return CType(objValue, DateTimeOffset).LocalDateTime
+            Return CDate(objValue).ToLocalTime()
+        End Function
+
+        ''' <summary>
+        ''' A time held as local time (a task's dates): the stored value as it is.
+        ''' </summary>
+        Friend Function LocalTime(strId As String) As Date
+            If Not Has(strId) Then Return Date.MinValue
+            Dim objValue = dicValues(strId)
+            Dim dteStored = If(TypeOf objValue Is DateTimeOffset, CType(objValue, DateTimeOffset).UtcDateTime, CDate(objValue))
+            Return Date.SpecifyKind(dteStored, DateTimeKind.Local)
+        End Function
+
+        Friend Function Recipients(ParamArray arrTypes As Integer()) As String
+            Return String.Join("; ", lstRecipients.Where(Function(r) arrTypes.Contains(r.Key)).Select(Function(r) r.Value))
         End Function
     End Class
 

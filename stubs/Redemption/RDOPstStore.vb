@@ -4,8 +4,9 @@
 '   (without extension). Each directory in it is a mail folder: "Inbox/Sub/a.eml" gives the
 '   folders Inbox and Inbox\Sub. Entries ending in .eml (MIME) or .msg (Outlook) are the messages
 '   of their folder; other entries are ignored. Folders and messages keep the archive's order. An
-'   entry's last-write time is the message's LastModificationTime. A folder's DefaultItemType
-'   follows the class of its first message (mail when empty).
+'   entry's last-write time is the message's LastModificationTime. A .msg keeps its own class
+'   (RDOMail.Create: RDOAppointmentItem, RDOTaskItem or RDOMail); an .eml is a mail. A folder's
+'   DefaultItemType follows the class of its first message (mail when empty).
 ' The whole archive is read once at logon; nothing keeps the file open or writes to it.
 Imports System.IO
 Imports System.IO.Compression
@@ -45,7 +46,7 @@ Namespace Redemption
                             objIn.CopyTo(objMem)
                             arrBytes = objMem.ToArray()
                         End Using
-                        Dim objMail As New RDOMail(StoreID & "M" & (dicMessages.Count + 1).ToString("X6"), StoreID, arrBytes, strExt = ".msg", objEntry.LastWriteTime.LocalDateTime)
+                        Dim objMail = RDOMail.Create(StoreID & "M" & (dicMessages.Count + 1).ToString("X6"), StoreID, arrBytes, strExt = ".msg", objEntry.LastWriteTime.LocalDateTime)
                         dicMessages.Add(objMail.EntryID, objMail)
                         objFolder.lstMessages.Add(objMail)
                     End If
