@@ -48,6 +48,19 @@ Public Class PstTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Writes objMsg (a MsgKit appointment, task or email) as the .msg entry strEntry. Late bound:
+    ''' Appointment.Save and Task.Save hide Email.Save, which would write an IPM.Note.
+    ''' </summary>
+    Private Shared Sub AddMsg(objZip As ZipArchive, strEntry As String, objMsg As Object)
+        Using objMem As New MemoryStream(), objOut = objZip.CreateEntry(strEntry).Open()
+            objMsg.Save(objMem)
+            objMsg.Dispose()
+            Dim arrBytes = objMem.ToArray()
+            objOut.Write(arrBytes, 0, arrBytes.Length)
+        End Using
+    End Sub
+
     Friend Shared Sub CallPrivate(o As Object, strName As String, ParamArray args As Object())
         o.GetType().GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, args)
     End Sub
@@ -329,5 +342,51 @@ Public Class PstTests
                                  End Sub, Sub(d) Convert(d, 0, "optNone")))
         Assert.Single(lstBoxes)
         Assert.Empty(Directory.GetFileSystemEntries(strOut))
+    End Sub
+
+    ''' <summary>
+    ''' A store with Inbox (a mail), Calendar (two appointments) and Tasks (two tasks); in Settings,
+    ''' Naming, appointments get Subject then Start and tasks Subject then DueDate. Each item's PDF
+    ''' is named from its own class's fields and shows them above its body; the mail as before.
+    ''' </summary>
+    <Fact>
+    Public Sub BatchNamesAndShowsAppointmentsAndTasksByTheirOwnFields()
+        Dim strStore = Path.Combine(strDir, "Cal.pst")
+        Using objZip = ZipFile.Open(strStore, ZipArchiveMode.Create)
+            AddMail(objZip, "Inbox/a.eml", "Alice <alice@x.com>", "Bob <bob@y.com>", "First", "05 Mar 2024 12:00")
+            For i = 1 To 2
+                Dim objAppt As New MsgKit.Appointment(New MsgKit.Sender("olga@x.com", "Olga"), "Meeting " & i) With {.Location = "Room " & i, .BodyText = "Agenda " & i,
+                    .MeetingStart = #3/7/2024 9:00:00 AM#.AddDays(i).ToUniversalTime(), .MeetingEnd = #3/7/2024 10:30:00 AM#.AddDays(i).ToUniversalTime()}
+                objAppt.Recipients.AddTo("bob@y.com", "Bob")
+                AddMsg(objZip, "Calendar/" & i & ".msg", objAppt)
+                AddMsg(objZip, "Tasks/" & i & ".msg", New MsgKit.Task(New MsgKit.Sender("olga@x.com", "Olga"), "Task " & i) With {.BodyText = "Steps " & i,
+                    .StartDate = #3/1/2024#, .DueDate = #3/14/2024#.AddDays(i), .Status = MsgKit.Enums.TaskStatus.InProgress, .PercentageComplete = 0.25 * i, .Owner = "Tom"})
+            Next
+        End Using
+        Dim dicStored = SettingsTests.Snapshot()
+        Try
+            Assert.Empty(RunInWindow(Sub(b)
+                                         b.cmdSettings.PerformClick()
+                                         CallPrivate(b, "LoadPST", strStore)
+                                         b.lblAccountsList.Checked = True
+                                         CallPrivate(b, "cmdStartBatchConversionToPdf_Click", Nothing, EventArgs.Empty)
+                                     End Sub,
+                                     Sub(d)
+                                         Dim s = TryCast(d, fSettings)
+                                         If s Is Nothing Then Convert(d, 0, "optNone") : Return
+                                         s.cboAppointment1.SelectedItem = "Subject" : s.cboAppointment2.SelectedItem = "Start" : s.cboSeparatorAppointment.SelectedItem = "Hypen (-)"
+                                         s.cboTask1.SelectedItem = "Subject" : s.cboTask2.SelectedItem = "DueDate" : s.cboSeparatorTask.SelectedItem = "Hypen (-)"
+                                         s.cmdSave.PerformClick()
+                                     End Sub))
+        Finally
+            SettingsTests.Restore(dicStored)
+        End Try
+        Assert.Equal("2024-03-05-12-00-00-First.pdf", OutFiles("Cal\Inbox"))
+        Assert.Equal("Meeting 1-2024-03-08-09-00-00.pdf,Meeting 2-2024-03-09-09-00-00.pdf", OutFiles("Cal\Calendar"))
+        Assert.Equal("Task 1-2024-03-15-00-00-00.pdf,Task 2-2024-03-16-00-00-00.pdf", OutFiles("Cal\Tasks"))
+        Dim fnText = Function(strPdf As String) PdfTests.Tool("pdftotext", "-raw """ & Path.Combine(strOut, "Cal", strPdf) & """ -").Replace(vbLf, " ")
+        Dim strAppt = fnText("Calendar/Meeting 2-2024-03-09-09-00-00.pdf"), strTask = fnText("Tasks/Task 2-2024-03-16-00-00-00.pdf")
+        Assert.Contains("Subject: Meeting 2 Location: Room 2 Start: " & #3/9/2024 9:00:00 AM#.ToString("F") & " End: " & #3/9/2024 10:30:00 AM#.ToString("F") & " Organizer: Olga Required Attendees: Bob Agenda 2", strAppt)
+        Assert.Contains("Subject: Task 2 Start date: " & #3/1/2024#.ToString("D") & " Due date: " & #3/16/2024#.ToString("D") & " Status: In Progress % Complete: 50% Owner: Tom Steps 2", strTask)
     End Sub
 End Class

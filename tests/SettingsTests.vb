@@ -14,7 +14,7 @@ Public Class SettingsTests
     ''' <summary>
     ''' The stored settings but the licence, by "subkey|value name", so that each test can give them back.
     ''' </summary>
-    Private Shared Function Snapshot() As Dictionary(Of String, Object)
+    Friend Shared Function Snapshot() As Dictionary(Of String, Object)
         Dim dic As New Dictionary(Of String, Object)
         Using objRoot = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\PeldeNor\PTPC")
             For Each strKey In {""}.Concat(objRoot.GetSubKeyNames())
@@ -32,6 +32,13 @@ Public Class SettingsTests
     ''' Gives back the settings as they were before the test, so the other classes' jobs run on them.
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
+        Restore(dicStored)
+    End Sub
+
+    ''' <summary>
+    ''' Gives back the settings of a Snapshot: values stored since are removed, the others rewritten.
+    ''' </summary>
+    Friend Shared Sub Restore(dicStored As Dictionary(Of String, Object))
         For Each kv In Snapshot().Where(Function(x) Not dicStored.ContainsKey(x.Key))
             Dim arrKey = kv.Key.Split("|"c)
             Using objKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(("Software\PeldeNor\PTPC\" & arrKey(0)).TrimEnd("\"c), True)
