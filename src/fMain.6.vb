@@ -280,10 +280,11 @@ Err_Handler:
   ''' export carries over. cmbPDF index 0 writes one PDF per email. Index 1 merges them into one PDF
   ''' named from tbOnePdfName. colItems is keyed by each item's Name and holds its Tag. The main
   ''' form is hidden while the progress dialog runs and is shown again whatever the result. The
-  ''' success text is set only on OK.
+  ''' success text is set only on OK. colEmails are the emails to export, the checked ones when not given.
   ''' </summary>
-  Private Sub subSavecheckedEmailsToPdfs()
+  Private Sub subSavecheckedEmailsToPdfs(Optional ByVal colEmails As IList = Nothing)
 10: On Error GoTo Err_Handler
+15: If colEmails Is Nothing Then colEmails = lvEmails.CheckedItems
 20: If Not IsValidCall() Then Exit Sub
 30: blnMergeEmailsToOnePdf = False
 40: blnMergeFolderToOnePdf = False
@@ -293,7 +294,7 @@ Err_Handler:
 80: dicPdfsList.Clear()
 90: dicFolderItemsCount.Clear()
 100: colItems.Clear()
-110: If lvEmails.CheckedItems.Count > 0 Then
+110: If colEmails.Count > 0 Then
 120:   Dim frmSaveAsPdf As New fSaveAsPdfEmails
 130:   If frmSaveAsPdf.ShowDialog() = DialogResult.OK Then
 140:     Dim intPdfMode As Integer = 0
@@ -332,7 +333,7 @@ Err_Handler:
 450:      strPdfDestinationFolder = .tbDestinationFolder.Text
 460:    End With
 470:    WorkMode = eBatchMode.eBatchEmailsToPDF
-480:    For Each objItem As ListViewItem In lvEmails.CheckedItems
+480:    For Each objItem As ListViewItem In colEmails
 490:      colItems.Add(objItem.Name, CStr(objItem.Tag))
 500:    Next
 520:    Me.Hide()

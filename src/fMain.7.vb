@@ -305,64 +305,10 @@ Err_Handler:
     End Function
 
     ''' <summary>
-    ''' Exports the selected emails (more than one) as subSavecheckedEmailsToPdfs does for the
-    ''' checked ones: one PDF each (cmbPDF 0) or merged into one (cmbPDF 1).
+    ''' Exports the selected emails (more than one) as subSavecheckedEmailsToPdfs does the checked ones.
     ''' </summary>
     Private Sub subSaveEmailsToPdfs()
-10:     On Error GoTo Err_Handler
-20:     If Not IsValidCall() Then Exit Sub
-30:     blnMergeEmailsToOnePdf = False
-40:     blnMergeFolderToOnePdf = False
-50:     blnMergeMailboxToOnePdf = False
-60:     dicFilesToBeEmbeddedToPdf.Clear()
-70:     dicBookmarkNames.Clear()
-80:     dicPdfsList.Clear()
-90:     dicFolderItemsCount.Clear()
-100:    colItems.Clear()
-110:    If lvEmails.SelectedItems.Count = 0 Then Exit Sub
-120:    Dim frmSaveAsPdf As New fSaveAsPdfEmails
-130:    If frmSaveAsPdf.ShowDialog() <> DialogResult.OK Then Exit Sub
-140:    With frmSaveAsPdf
-150:        If .cmbPDF.SelectedIndex = 1 Then
-160:            blnMergeEmailsToOnePdf = True
-170:            If .optCombineNone.Checked Then
-180:                intAttachmentType = enPDFExportMode.None
-190:            ElseIf .optCombineExtractAttachment.Checked Then
-200:                intAttachmentType = enPDFExportMode.ExtractAttachmentSeparately
-210:            ElseIf .optCombineEmbedAttachment.Checked Then
-220:                intAttachmentType = enPDFExportMode.EmbedAttachmentToPdf
-230:            ElseIf .optCombineAttachmentToPdf.Checked Then
-240:                intAttachmentType = enPDFExportMode.AttachmentToPdf
-250:            End If
-260:            strOnePdfName = .tbOnePdfName.Text
-270:        ElseIf .optAttachmentToPdf.Checked Then
-280:            intAttachmentType = enPDFExportMode.AttachmentToPdf
-290:        ElseIf .optExtractAttachment.Checked Then
-300:            intAttachmentType = enPDFExportMode.ExtractAttachmentSeparately
-310:        ElseIf .optEmbedAttachment.Checked Then
-320:            intAttachmentType = enPDFExportMode.EmbedAttachmentToPdf
-330:        ElseIf .optCombineAttachmentsToOnePdf.Checked Then
-340:            intAttachmentType = enPDFExportMode.CombineAttachmentsToOnePdf
-350:        ElseIf .optCombineEmailAndAttachmentsToOnePdf.Checked Then
-360:            intAttachmentType = enPDFExportMode.CombineEmailAndAttachmentsToOnePdf
-370:        Else
-380:            intAttachmentType = enPDFExportMode.None
-390:        End If
-400:        strPdfDestinationFolder = .tbDestinationFolder.Text
-410:    End With
-420:    WorkMode = eBatchMode.eBatchEmailsToPDF
-430:    For Each objItem As ListViewItem In lvEmails.SelectedItems
-440:        colItems.Add(objItem.Name, CStr(objItem.Tag))
-450:    Next
-460:    Me.Hide()
-470:    frmOutlookAlert = New fProgress
-480:    If frmOutlookAlert.ShowDialog(Me) = DialogResult.OK Then
-490:        lblSearchInfo.Text = "Export of Emails to PDF files successfully completed on " & Now
-500:    End If
-510:    MyBase.Show()
-520:    Exit Sub
-Err_Handler:
-530:    subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "fMain.subSaveEmailsToPdfs")
+        subSavecheckedEmailsToPdfs(lvEmails.SelectedItems)
     End Sub
 
     ''' <summary>
