@@ -30,7 +30,7 @@ Public Class cSingleList
 50:         arrLstItems = Split(strLists, strSeparator)
 
 60:         For Each objLstItem As Object In arrLstItems
-70:             If objLstItem <> "" Then
+70:             If Trim(CStr(objLstItem)) <> "" Then
 80:                 strLstItems = Trim(CStr(objLstItem))
 90:                 If Not dicList.ContainsKey(strLstItems) Then
 100:                    dicList.Add(strLstItems, strLstItems)
@@ -323,7 +323,7 @@ L0:
 40:     If dicList.Count > 0 Then
 
 50:         For Each strValToAdd In dicList.Values
-121:            If Not Lb.Items.ContainsKey(strValToAdd) Then
+121:            If Not fncHasItemName(Lb, strValToAdd) Then
 122:                itm = Lb.Items.Add(strValToAdd, fncGetFileName(strValToAdd), "pdf")
 123:                itm.SubItems.Add(fncGetFolderPath(strValToAdd))
                 End If
@@ -336,6 +336,15 @@ L0:
 120:    Call subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "SingleList.ToListView")
 
     End Sub
+    ''' <summary>
+    ''' True when an item's Name is strName, compared with case, unlike Items.ContainsKey.
+    ''' </summary>
+    Private Function fncHasItemName(ByVal Lb As Windows.Forms.ListView, ByVal strName As String) As Boolean
+        For Each itmB As Windows.Forms.ListViewItem In Lb.Items
+            If String.Equals(itmB.Name, strName, StringComparison.Ordinal) Then Return True
+        Next
+        Return False
+    End Function
     ''' <summary>
     ''' Example: "C:\a\report.pdf" gives "report".
     ''' </summary>
