@@ -73,6 +73,7 @@ Partial Public Class fMain
 
         End If
 
+        frm.Dispose()
 390:    frm = Nothing
 400:    Exit Sub
 
@@ -240,8 +241,8 @@ Err_Handler:
 #Region "ALL CONTROLS IN NAVIGATION FRAME ARE HERE"
 
     ''' <summary>
-    ''' Enables everything, including basket export. Callers then switch off the buttons that do not
-    ''' apply to the current page.
+    ''' Enables everything, and basket export when the basket holds items. Callers then switch off
+    ''' the buttons that do not apply to the current page.
     ''' </summary>
     Private Sub EnableAllNavigationButtons()
 
@@ -255,7 +256,7 @@ Err_Handler:
 
         cmdSaveAsPdfFolders.Enabled = True
         cmdSaveAsPdfEmails.Enabled = True
-        cmdSaveAsPdfBasket.Enabled = True
+        cmdSaveAsPdfBasket.Enabled = (lvBasket.Items.Count > 0)
 
     End Sub
 
@@ -290,7 +291,7 @@ Err_Handler:
     ''' <summary>
     ''' Sets the buttons for the first page of a newly listed folder. First and Previous are always
     ''' off, and Next and Last are on only when there is more than one page. Basket export is only
-    ''' ever switched on here, and only when the basket holds items.
+    ''' ever switched on when the basket holds items.
     ''' </summary>
     Private Sub InitializeNavigationButtons()
 
