@@ -291,10 +291,10 @@ ErrHandler:
                 strExtensionName = mFileHandling.GetExtensionNameFromFileName(strFile)
                 strExtensionNameWithoutDot = mFileHandling.GetExtensionNameWithoutDotFromFileName(strFile)
                 If il16.Images.ContainsKey(strExtensionName) = False Then
-                    icon = FileAssociatedIcon.GetIconForExtension(strExtensionName, ShellIconSize.SmallIcon)
                     ' An icon that cannot be added falls back to the blank image instead of
                     ' aborting the whole file. The normal handler is restored after this block.
                     On Error Resume Next
+                    icon = FileAssociatedIcon.GetIconForExtension(strExtensionName, ShellIconSize.SmallIcon)
                     il16.Images.Add(strExtensionNameWithoutDot, icon)
                     If Err.Number <> 0 Then
                         il16.Images.Add(strExtensionNameWithoutDot, My.Resources.Resource1.blank)
@@ -317,8 +317,8 @@ ErrHandler:
                 '"File Name", "Type", "Folder Path", "Date Modified", "Size"
                 myFileInfo = My.Computer.FileSystem.GetFileInfo(strFile)
                 ' Sub items are positional, so their order must match the basket's column order.
-                lvItem.SubItems.Add(mFileHandling.fncGetFolderPath(strFile))
                 lvItem.SubItems.Add("")
+                lvItem.SubItems.Add(mFileHandling.fncGetFolderPath(strFile))
                 lvItem.SubItems.Add(myFileInfo.LastWriteTime)
                 lvItem.SubItems.Add(mFileHandling.GetFileSizeFromBytes(myFileInfo.Length))
             End If
