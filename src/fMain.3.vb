@@ -696,6 +696,7 @@ Err_Handler:
 
 Err_Handler:
 390:    subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "fMain.SaveEmailToPdf")
+    MyBase.Show()
 
     End Sub
 

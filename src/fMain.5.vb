@@ -162,6 +162,7 @@ Err_Handler:
 ' failing line.
 Err_Handler:
 600:    subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "fMain.subBasketToPdf")
+    Me.Show()
     End Sub
 
 
@@ -338,6 +339,7 @@ Err_Handler:
 
 Err_Handler:
 610:    subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "fMain.subSaveFolderToPdfFiles")
+    Me.Show()
     End Sub
 
     ''' <summary>
@@ -498,6 +500,7 @@ Err_Handler:
 
 Err_Handler:
 920:    subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "MSOffice.subSavePstToPdfs")
+    Me.Show()
     End Sub
 
 

@@ -169,6 +169,7 @@ Err_Handler:
 70: Dim selectedItems As ListView.SelectedListViewItemCollection =
         CType(e.Data.GetData(GetType(ListView.SelectedListViewItemCollection)), ListView.SelectedListViewItemCollection)
 
+    If selectedItems Is Nothing Then Exit Sub
 80: lvEmails.ListViewItemSorter = Nothing
 90: Dim insertedItem As ListViewItem = Nothing
 100: Dim oldIndex As String
@@ -351,6 +352,7 @@ Err_Handler:
 
 Err_Handler:
 630: subGlobalErrorHandler(Err.Description, Err.Number, Erl, "MSOffice.subSavecheckedEmailsToPdfs")
+    MyBase.Show()
   End Sub
 
   ''' <summary>

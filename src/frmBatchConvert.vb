@@ -529,6 +529,7 @@ L0:
 910:    Exit Sub
 L0:
 920:    Call subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "frmBatchConvert.subSavePstToPdfs")
+    Me.Show()
     End Sub
 
     ''' <summary>
@@ -907,6 +908,7 @@ L0:
 570:    Exit Sub
 L0:
 580:    Call subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "frmBatchConvert.subSaveFolderToPdfFiles")
+    Me.Show()
     End Sub
 
     Private Sub tvAccounts_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles tvAccounts.AfterSelect
