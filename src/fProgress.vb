@@ -71,7 +71,7 @@ L0:
         Const lcstrSource As String = "fOutlookAlert.fOutlookAlert_Load"
 10:     On Error GoTo L0
 
-20:     Me.SetDesktopLocation(My.Computer.Screen.WorkingArea.Width - Me.Width, My.Computer.Screen.WorkingArea.Height - Me.Height)
+20:     Me.SetDesktopLocation(My.Computer.Screen.WorkingArea.Right - Me.Width, My.Computer.Screen.WorkingArea.Bottom - Me.Height)
 
 
 40:     BackgroundWorker1.RunWorkerAsync()
@@ -138,6 +138,7 @@ L0:
 
 210:                        If Not .EmailName = "" Then
 220:                            lblStatusOverall.Text = .EmailName
+                                lblStatusOverall.Visible = True
 230:
                             Else
 
