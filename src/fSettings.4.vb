@@ -13,8 +13,8 @@ Partial Public Class fSettings
     End Sub
     ''' <summary>
     ''' Input may list several extensions separated by commas. Lowercasing the whole text first
-    ''' makes the duplicate check ignore case, so "PDF,doc" adds "pdf" and "doc". Only the whole
-    ''' string is trimmed, not each piece.
+    ''' makes the duplicate check ignore case, so "PDF,doc" adds "pdf" and "doc". Each piece is
+    ''' trimmed, and empty pieces are skipped.
     ''' </summary>
     Private Sub cmdAddNewExtension_Click(sender As Object, e As EventArgs) Handles cmdAddNewExtension.Click
 10:     On Error GoTo L0
@@ -27,8 +27,8 @@ Partial Public Class fSettings
 40:     If ext <> "" Then
 50:         arr = Split(ext, ",")
 60:         For Each ext In arr
-70:             If lbExtensions.Items.Contains(ext) = False Then
-80:                 lbExtensions.Items.Add(ext)
+70:             If Trim(ext) <> "" AndAlso lbExtensions.Items.Contains(Trim(ext)) = False Then
+80:                 lbExtensions.Items.Add(Trim(ext))
 90:                 txtNewExtension.Text = ""
 100:            End If
 110:        Next
