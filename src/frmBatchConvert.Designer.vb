@@ -309,7 +309,7 @@ Partial Class frmBatchConvert
         '
         Me.cmdClosePst.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.cmdClosePst.ImageAlign = System.Drawing.ContentAlignment.MiddleRight
-        Me.cmdClosePst.ImageKey = "Pst_add"
+        Me.cmdClosePst.ImageKey = "Pst_Close"
         Me.cmdClosePst.ImageList = Me.il32
         Me.cmdClosePst.Location = New System.Drawing.Point(164, 52)
         Me.cmdClosePst.Margin = New System.Windows.Forms.Padding(3, 0, 3, 0)
