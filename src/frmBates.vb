@@ -74,6 +74,10 @@ L0:
 70:         lblWarning.Text = "Font Size should be greater than zero!"
 80:         Exit Sub
 90:     End If
+        If tbTemplateName.ReadOnly = False And objGlobalSettings.Bates.dicList.ContainsKey(Trim(tbTemplateName.Text)) Then
+            lblWarning.Text = "A Profile with the same name already exists! Please try with another name"
+            Exit Sub
+        End If
 100:    TemplateNameToEdit = Trim(tbTemplateName.Text)
 110:    Call SaveBatesTemplate(TemplateNameToEdit)
 120:    Me.DialogResult = DialogResult.OK

@@ -39,6 +39,10 @@ Public Class frmSecurity
                 lblWarning.Text = "Enter a template name to continue!"
                 Exit Sub
             Else
+                If tbTemplateName.ReadOnly = False And objGlobalSettings.Securitys.dicList.ContainsKey(Trim(tbTemplateName.Text)) = True Then
+                    lblWarning.Text = "A Profile with the same name already exists! Please try with another name"
+                    Exit Sub
+                End If
                 TemplateNameToEdit = Trim(tbTemplateName.Text)
                 Call SaveSecurityTemplate(TemplateNameToEdit)
             End If
@@ -283,8 +287,8 @@ L0:
         Dim strTemplateName As String = ""
 
         ' InputBox returns "" on Cancel, which the check below treats as no action. The name is
-        ' not trimmed here.
-        strTemplateName = InputBox("Enter a name for the Profile", "New Profile", "Profile1")
+        ' trimmed here.
+        strTemplateName = Trim(InputBox("Enter a name for the Profile", "New Profile", "Profile1"))
 
         If strTemplateName <> "" Then
             If objGlobalSettings.Securitys.dicList.ContainsKey(strTemplateName) = True Then

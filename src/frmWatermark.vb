@@ -247,6 +247,10 @@ L0:
             End If
             '801
             Dim strAns As String = ""
+            If tbTemplateName.ReadOnly = False And objGlobalSettings.Watermarks.dicList.ContainsKey(Trim(tbTemplateName.Text)) Then
+                lblWarning.Text = "A Profile with the same name already exists! Please try with another name"
+                Exit Sub
+            End If
             '901
             TemplateNameToEdit = Trim(tbTemplateName.Text)
             '150
@@ -1002,8 +1006,8 @@ L0:
     End Sub
 
     ''' <summary>
-    ''' InputBox returns "" on Cancel, which ends here without saving. The name is compared exactly
-    ''' as typed, without trimming. The new profile takes the current control values.
+    ''' InputBox returns "" on Cancel, which ends here without saving. The name is trimmed before it
+    ''' is compared. The new profile takes the current control values.
     ''' </summary>
     Private Sub cbNew_Click(sender As System.Object, e As System.EventArgs) Handles cbNew.Click
         '10
@@ -1011,7 +1015,7 @@ L0:
         '20
         Dim strSetting As String = ""
         '40
-        strSetting = InputBox("Enter a name for the Profile", "New Profile", "Profile1")
+        strSetting = Trim(InputBox("Enter a name for the Profile", "New Profile", "Profile1"))
         '50
         If strSetting <> "" Then
             '70
