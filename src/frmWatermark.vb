@@ -518,7 +518,7 @@ L0:
                     '560
                     On Error GoTo L0
                     '570
-                    localPDFWatermark = PDFWatermark
+                    If objGlobalSettings.Watermarks.dicList.ContainsKey(cboTemplates.Text) Then localPDFWatermark = objGlobalSettings.Watermarks.dicList(cboTemplates.Text) Else localPDFWatermark = PDFWatermark
                     '580
                 Else
                     '590
