@@ -58,7 +58,9 @@ L1:
 70:     fileFormat = mFreeImage.getFreeImageFormat(strImagePath, loadFlags)
 80:     m_bmp = FreeImageAPI.FreeImage.LoadBitmap(strImagePath, FreeImageAPI.FREE_IMAGE_LOAD_FLAGS.DEFAULT, fileFormat)
 90:     If m_bmp IsNot Nothing Then
+            Dim m_bmpLoaded As System.Drawing.Bitmap = m_bmp
 100:        m_bmp = ScaleImage(m_bmp, FIXED_HEIGHT, FIXED_WIDTH)
+            m_bmpLoaded.Dispose()
 
 110:        bestFitWidth = m_bmp.Width
 120:        bestFitHeight = m_bmp.Height
