@@ -315,7 +315,7 @@ ErrorHandler:
                 dtmDate = objOutlookItem.SentOn
 
                 If Err.Number Then
-                    strValue = Now
+                    dtmDate = Now
                 End If
                 Err.Clear()
                 If objGlobalSettings.DateFormatToUse <> "" Then
@@ -395,6 +395,8 @@ ErrorHandler:
                 strValue = GetEnumString(LCase("Importance"), objOutlookItem.Importance)
             Case "IsRecurring"
                 strValue = objOutlookItem.IsRecurring
+            Case "RecurrenceState"
+                strValue = GetEnumString(LCase("RecurrenceState"), objOutlookItem.RecurrenceState)
 
             Case "Location"
                 strValue = objOutlookItem.Location
@@ -474,6 +476,10 @@ ErrorHandler:
 
             Case "Ownership"
                 strValue = GetEnumString(LCase("Ownership"), objOutlookItem.Ownership)
+            Case "PercentComplete"
+                strValue = objOutlookItem.PercentComplete
+            Case "ResponseState"
+                strValue = objOutlookItem.ResponseState
 
             Case "Role"
                 strValue = objOutlookItem.Role

@@ -374,18 +374,18 @@ Public Class PstTests
                                      Sub(d)
                                          Dim s = TryCast(d, fSettings)
                                          If s Is Nothing Then Convert(d, 0, "optNone") : Return
-                                         s.cboAppointment1.SelectedItem = "Subject" : s.cboAppointment2.SelectedItem = "Start" : s.cboSeparatorAppointment.SelectedItem = "Hypen (-)"
-                                         s.cboTask1.SelectedItem = "Subject" : s.cboTask2.SelectedItem = "DueDate" : s.cboSeparatorTask.SelectedItem = "Hypen (-)"
+                                         s.cboAppointment1.SelectedItem = "Subject" : s.cboAppointment2.SelectedItem = "Start" : s.cboAppointment3.SelectedItem = "RecurrenceState" : s.cboSeparatorAppointment.SelectedItem = "Hypen (-)" : s.cboSeparatorAppointment2.SelectedItem = "Hypen (-)"
+                                         s.cboTask1.SelectedItem = "Subject" : s.cboTask2.SelectedItem = "DueDate" : s.cboTask3.SelectedItem = "PercentComplete" : s.cboSeparatorTask.SelectedItem = "Hypen (-)" : s.cboSeparatorTask2.SelectedItem = "Hypen (-)"
                                          s.cmdSave.PerformClick()
                                      End Sub))
         Finally
             SettingsTests.Restore(dicStored)
         End Try
         Assert.Equal("2024-03-05-12-00-00-First.pdf", OutFiles("Cal\Inbox"))
-        Assert.Equal("Meeting 1-2024-03-08-09-00-00.pdf,Meeting 2-2024-03-09-09-00-00.pdf", OutFiles("Cal\Calendar"))
-        Assert.Equal("Task 1-2024-03-15-00-00-00.pdf,Task 2-2024-03-16-00-00-00.pdf", OutFiles("Cal\Tasks"))
+        Assert.Equal("Meeting 1-2024-03-08-09-00-00-Appointment Not Recurring.pdf,Meeting 2-2024-03-09-09-00-00-Appointment Not Recurring.pdf", OutFiles("Cal\Calendar"))
+        Assert.Equal("Task 1-2024-03-15-00-00-00-25.pdf,Task 2-2024-03-16-00-00-00-50.pdf", OutFiles("Cal\Tasks"))
         Dim fnText = Function(strPdf As String) PdfTests.Tool("pdftotext", "-raw """ & Path.Combine(strOut, "Cal", strPdf) & """ -").Replace(vbLf, " ")
-        Dim strAppt = fnText("Calendar/Meeting 2-2024-03-09-09-00-00.pdf"), strTask = fnText("Tasks/Task 2-2024-03-16-00-00-00.pdf")
+        Dim strAppt = fnText("Calendar/Meeting 2-2024-03-09-09-00-00-Appointment Not Recurring.pdf"), strTask = fnText("Tasks/Task 2-2024-03-16-00-00-00-50.pdf")
         Assert.Contains("Subject: Meeting 2 Location: Room 2 Start: " & #3/9/2024 9:00:00 AM#.ToString("F") & " End: " & #3/9/2024 10:30:00 AM#.ToString("F") & " Organizer: Olga Required Attendees: Bob Agenda 2", strAppt)
         Assert.Contains("Subject: Task 2 Start date: " & #3/1/2024#.ToString("D") & " Due date: " & #3/16/2024#.ToString("D") & " Status: In Progress % Complete: 50% Owner: Tom Steps 2", strTask)
     End Sub

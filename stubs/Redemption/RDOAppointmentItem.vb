@@ -2,7 +2,7 @@
 ' Hands on to: RDOMail (subject, sender, body, attachments) and the .msg's own MAPI properties as
 ' MsgReader reads them: Start and End (PidLidAppointmentStartWhole/EndWhole, UTC, given in local
 ' time), Duration in minutes (PidLidAppointmentDuration, else End - Start), Location, BusyStatus,
-' IsRecurring (PidLidRecurring), MeetingStatus (the meeting, received and canceled bits of
+' IsRecurring (PidLidRecurring) and RecurrenceState, MeetingStatus (the meeting, received and canceled bits of
 ' PidLidAppointmentStateFlags, which are Outlook's OlMeetingStatus values), RequiredAttendees and
 ' OptionalAttendees (PidLidToAttendeesString/CcAttendeesString, else the To and Cc recipients),
 ' Resources (the Bcc, resource and room recipients), Organizer (the sent-representing name, else
@@ -72,6 +72,13 @@ Namespace Redemption
         Public ReadOnly Property IsRecurring As Boolean
             Get
                 Return Props.Flag("8223")
+            End Get
+        End Property
+
+        ''' <summary>0 not recurring, 1 the series (a store holds no single occurrences).</summary>
+        Public ReadOnly Property RecurrenceState As Integer
+            Get
+                Return If(IsRecurring, 1, 0)
             End Get
         End Property
 

@@ -2,8 +2,8 @@
 ' Hands on to: RDOMail (subject, sender, body, attachments) and the .msg's own MAPI properties as
 ' MsgReader reads them (MS-OXOTASK named properties): StartDate, DueDate and DateCompleted (held
 ' as local time, given as they are), Complete, Status (OlTaskStatus), Owner, ActualWork and
-' TotalWork (minutes), IsRecurring (PidLidTaskFRecurring, else PidLidRecurring), Role, TeamTask,
-' Delegator (PidLidTaskAssigner), DelegationState (PidLidTaskAcceptanceState), Ownership,
+' TotalWork (minutes), PercentComplete, ResponseState, IsRecurring (PidLidTaskFRecurring, else
+' PidLidRecurring), Role, TeamTask, Delegator (PidLidTaskAssigner), DelegationState (PidLidTaskAcceptanceState), Ownership,
 ' ContactNames (PidLidContacts). Only the members that the program's task naming fields read are
 ' here. SaveAs olHTML's header block: Subject, Start date, Due date, Status, % Complete, Owner,
 ' Attachments.
@@ -46,6 +46,20 @@ Namespace Redemption
         Public ReadOnly Property Status As Integer
             Get
                 Return CInt(Props.Number("8101"))
+            End Get
+        End Property
+
+        ''' <summary>PidLidPercentComplete (0 to 1) as 0 to 100.</summary>
+        Public ReadOnly Property PercentComplete As Integer
+            Get
+                Return CInt(Props.Number("8102") * 100)
+            End Get
+        End Property
+
+        ''' <summary>0 simple, 1 assigned, 2 accepted, 3 declined (PidLidTaskAcceptanceState).</summary>
+        Public ReadOnly Property ResponseState As Integer
+            Get
+                Return CInt(Props.Number("812A"))
             End Get
         End Property
 
