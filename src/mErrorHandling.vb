@@ -14,6 +14,7 @@ Public Module mErrorHandling
     ''' building or showing it is swallowed, so reporting never raises a new error into the caller.
     ''' </summary>
     Public Sub subGlobalErrorHandler(strErrorDescription As String, intErrorNumber As Long, intErrorLine As Integer, strSubRoutine As String)
+        Dim strErrorSource As String = Err.Source
 20:     On Error GoTo L1
 
 30:     Err.Clear()
@@ -22,7 +23,7 @@ Public Module mErrorHandling
 40:     strErrorReport = "PST 2 PDF Converter: " & fncAppVersion() & vbCrLf
 50:     strErrorReport = strErrorReport & "At Line: " & intErrorLine & vbCrLf
 60:     strErrorReport = strErrorReport & "In Function: " & strSubRoutine & vbCrLf
-70:     strErrorReport = strErrorReport & "Source: " & Err.Source & vbCrLf
+70:     strErrorReport = strErrorReport & "Source: " & strErrorSource & vbCrLf
 80:     strErrorReport = strErrorReport & "Exception Number: " & intErrorNumber & vbCrLf
 90:     strErrorReport = strErrorReport & "Exception Description: " & strErrorDescription & vbCrLf
 100:    strErrorReport = strErrorReport & "OS:" & My.Computer.Info.OSVersion & " (" & My.Computer.Info.OSPlatform & ")" & vbCrLf
