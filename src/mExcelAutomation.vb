@@ -65,7 +65,7 @@ Public Module mExcelAutomation
 
     ''' <summary>
     ''' Opens the workbook, applies page setup to every worksheet and exports it to PDF. Returns the
-    ''' written path, an empty string in one error case, or Nothing when Excel cannot be started or
+    ''' written path, an empty string in some error cases, or Nothing when Excel cannot be started or
     ''' the input file does not exist.
     ''' </summary>
     Public Function ExcelAppToPdf(strExcelDocPath As String, strOutputFile As String) As String
@@ -228,7 +228,7 @@ Public Module mExcelAutomation
 1130:                   objDocSheet.SaveAs(pdfDocumentFinalPath, typExportToFile.wdFormatPDF)
 1140:               End If
 
-1150:               Err.Clear()
+1150:               If My.Computer.FileSystem.FileExists(pdfDocumentFinalPath) Then Err.Clear()
 
 1160:               If Not My.Computer.FileSystem.FileExists(pdfDocumentFinalPath) Then
 1170:                   Select Case Err.Number
@@ -250,7 +250,7 @@ Public Module mExcelAutomation
                                 End If
                             ' Keeps at most 8 characters of the output file name in the same
                             ' folder and retries, e.g. "Quarterly Report" becomes "Quarterl". An
-                            ' empty name gives up.
+                            ' empty name, or one that is not cut, gives up.
                             Case 9105
 1270:                           Err.Clear()
 
@@ -261,8 +261,9 @@ Public Module mExcelAutomation
 1320:                           If Len(strFileName) > 8 Then
 1330:                               strFileName = Left(strFileName, 8)
 1340:                           End If
-1350:                           If Not strFileName = "" Then
+1350:                           If Not strFileName = "" And strFileName <> fncGetFileName(strOutputFile) Then
 1360:                               strOutputFile = fncClearEndSlash(strFolderPath) & "\" & strFileName
+                                    pdfDocumentFinalPath = strOutputFile & strExtension
                                     Continue Do
 1370:                           Else
 1390:                               GoTo L8
@@ -302,6 +303,10 @@ L8:
 1590:               objExcelDocument = Nothing
 1600:               Exit Do
                 Loop
+            Else
+                ReleaseCOM(objExcelDocument, True)
+                objExcelDocument = Nothing
+                pdfDocumentFinalPath = ""
             End If
         Else
             ' No input file: returns Nothing without changing the ISO setting or opening a
