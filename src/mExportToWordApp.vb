@@ -187,20 +187,24 @@ L0:
                 ' to them as "cid:" plus that value. Replace compares case-sensitively by default,
                 ' so only lower-case "cid:" references are rewritten.
                 If strAttachmentFileName <> vbNullString Then
-                    ' Attachments that share a file name are saved to the same path.
-                    strAttachmentPath = fncClearEndSlash(strImageTempFolder) & "\" & GetValidFileName(ouiAttachment.filename)
+                    ' Each saved name is prefixed with its index, so attachments that share a file
+                    ' name are saved to different paths.
+                    strAttachmentPath = fncClearEndSlash(strImageTempFolder) & "\" & intFileIndex & "_" & GetValidFileName(ouiAttachment.filename)
 
                     ouiAttachment.SaveAsFile(strAttachmentPath)
 
                     intFileIndex = intFileIndex + 1
                     strHtmlBody = Replace(strHtmlBody, "cid:" & strAttachmentFileName, strAttachmentPath)
                 End If
+                ReleaseCOM(ouiAttachment, True)
+                ouiAttachment = Nothing
             Next ouiAttachment
 
         End If
 
         'Release outlook attachment objects
         ReleaseCOM(objAttachments, True)
+        objAttachments = Nothing
 
         Return strHtmlBody
 L0:
@@ -208,6 +212,11 @@ L0:
                    Err.Number,
                    Erl(),
                    "MSOffice.GetFilteredHtmlBody")
+
+        If Not objAttachments Is Nothing Then
+            ReleaseCOM(objAttachments, True)
+            objAttachments = Nothing
+        End If
 
         Return GetFilteredHtmlBody
 
@@ -301,22 +310,22 @@ L0:
 
                         'update skype embedded images with extensions to the html embedded img name which has no extension
                         If GetExtensionNameFromFileName(strSavedFilePath) = vbNullString And blnSkypeFile = True Then
-                            ' intFileIndex counts every attachment, including those skipped for
-                            ' having no content ID. This lookup therefore assumes the n-th image
-                            ' URL in the HTML belongs to the n-th attachment.
+                            ' intFileIndex counts only attachments with a content ID. This lookup
+                            ' therefore assumes the n-th image URL in the HTML belongs to the n-th
+                            ' such attachment.
                             strFixedImgSelected = arrImageUrlList.Item(intFileIndex)
                             If strFixedImgSelected <> vbNullString Then
                                 strHTMLBody = Replace(strHTMLBody, strFixedImgSelected, strFilePath)
                             End If
                         End If
                     End If
+                    intFileIndex = intFileIndex + 1
                 End If
 ContinueForEach:
                 ' Each attachment is released inside the loop, so no COM reference outlives its
                 ' iteration.
                 ReleaseCOM(ouiAttachment, True)
                 ouiAttachment = Nothing
-                intFileIndex = intFileIndex + 1
             Next ouiAttachment
 
         End If
@@ -990,7 +999,7 @@ L2:
                 ElseIf IsZipFile(strFileName) Then
 
                     Call ConvertZipFileToPdf(strSourceFile, strParentFolderPath,
-                                             strFileName, strParentFileName)
+                                             strFileName, "")
                     blnIsConverted = True
                     DestinationFile = ""
                 Else
