@@ -70,13 +70,13 @@ LocalError:
 
     ''' <summary>
     ''' Returns iLength characters drawn from the literal below. A length of 0 or less gives an
-    ''' empty string. A new Random is made on every call, and on .NET Framework it is seeded from
-    ''' the tick count, so calls within the same tick return the same string.
+    ''' empty string. A new Random is made on every call, seeded from a new Guid, so calls within
+    ''' the same tick return different strings.
     ''' </summary>
     Public Function GenerateRandomString(ByRef iLength As Integer) As String
 10:     On Error GoTo LocalError
         'Instantiate random number generator.  
-20:     Dim r As New Random
+20:     Dim r As New Random(Guid.NewGuid().GetHashCode())
         'Possible characters  
 30:     Dim strLegalCharacters As Char() = "abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLOMNOPQRSTUVWXYZ0123456789".ToCharArray
         'String to hold the generated password 
@@ -816,7 +816,7 @@ LocalError:
 
                 Try
                     lngErlErrorLine = 40
-                    DeleteFileIOWithoutConfirmation(FileName)
+                    If Not DeleteFileIOWithoutConfirmation(FileName) AndAlso My.Computer.FileSystem.FileExists(FileName) Then Throw New System.IO.IOException()
                     lngErlErrorLine = 50
                 Catch ex As Exception
                     lngErlErrorLine = 70
@@ -1511,8 +1511,8 @@ LocalError:
 100:                    strExt = ""
 110:                    If Len(part) > intPartSize Then
 120:                        strExt = GetExtensionNameWithoutDotFromFileName(part)
-130:                        If strExt <> "" And strExt = Right(part, Len(strExt)) Then
-140:                            strExt = "." & strExt
+130:                        If strExt <> "" And strExt = LCase(Right(part, Len(strExt))) Then
+140:                            strExt = "." & Right(part, Len(strExt))
 150:                            strIndividualFileName = GetFileNameWithoutExtension(part)
 160:                            strIndividualFileName = Left(strIndividualFileName, intPartSize) & "~" & strExt
 170:                        Else
