@@ -60,7 +60,7 @@ Public Module mFreeImage
             Case "bmp"
                 mTmpFType = FREE_IMAGE_FORMAT.FIF_BMP
             Case "ico"
-                mTmpFType = FREE_IMAGE_FORMAT.FIF_BMP
+                mTmpFType = FREE_IMAGE_FORMAT.FIF_ICO
             Case "jpg", "jpeg"
                 mTmpFType = FREE_IMAGE_FORMAT.FIF_JPEG
                 ' Only some formats set their own load flags, and a new Case that needs flags has

@@ -15,6 +15,7 @@ Namespace FreeImageAPI
     Public Enum FREE_IMAGE_FORMAT
         FIF_UNKNOWN = -1
         FIF_BMP
+        FIF_ICO
         FIF_JPEG
         FIF_JNG
         FIF_KOALA
