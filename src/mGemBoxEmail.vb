@@ -261,7 +261,7 @@ ErrorHandler:
               <tr><th style=""vertical-align:top;"">To:</th><td style=""vertical-align:top;"">{2}</td></tr>{3}{4}
               <tr><th style=""vertical-align:top;"">Subject:</th><td style=""vertical-align:top;"">{5}</td></tr>
               {6}
-            </table><hr>", GetFromOfMessage(message, True), GetDateSent(message.Date), GetToOfMessage(message), GetCCOfMessage(message), GetBCCOfMessage(message), message.Subject, GetAttachmentNames(message.Attachments))
+            </table><hr>", GetFromOfMessage(message, True), GetDateSent(message.Date), GetToOfMessage(message), GetCCOfMessage(message), GetBCCOfMessage(message), System.Net.WebUtility.HtmlEncode(message.Subject), GetAttachmentNames(message.Attachments))
 
 40:         document.Content.End.LoadText(strBodyHtml, LoadOptions.HtmlDefault)
 50:     End If

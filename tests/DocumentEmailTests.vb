@@ -104,11 +104,11 @@ Public Class DocumentEmailTests
         Assert.Contains("Marker", PdfText(strPdf))
     End Sub
 
-    ''' <summary>A .msg gives the header table (From, To, CC, subject, attachment names) and its HTML body.</summary>
+    ''' <summary>A .msg gives the header table (From, To, CC, subject as text, attachment names) and its HTML body.</summary>
     <Fact>
     Public Sub MsgLoadsHeadersBodyAndAttachments()
         File.WriteAllText(InDir("notes.txt"), "attached")
-        Using objMsg As New MsgKit.Email(New MsgKit.Sender("alice@example.com", "Alice"), "Quarterly")
+        Using objMsg As New MsgKit.Email(New MsgKit.Sender("alice@example.com", "Alice"), "Quarterly <Q3>")
             objMsg.Recipients.AddTo("bob@example.com", "Bob")
             objMsg.Recipients.AddCc("carol@example.com", "Carol")
             objMsg.BodyHtml = "<p>Bodytext here</p>"
@@ -123,7 +123,7 @@ Public Class DocumentEmailTests
         objDocument.Save(InDir("mail.pdf"), New GemBox.Document.PdfSaveOptions)
 
         Dim strText = PdfText(InDir("mail.pdf"))
-        For Each strPart In {"Alice", "alice@example.com", "Bob", "CC:", "Carol", "Quarterly", "notes.txt", "Bodytext"}
+        For Each strPart In {"Alice", "alice@example.com", "Bob", "CC:", "Carol", "Quarterly", "<Q3>", "notes.txt", "Bodytext"}
             Assert.Contains(strPart, strText)
         Next
     End Sub
