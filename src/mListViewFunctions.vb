@@ -160,8 +160,8 @@ Module mListViewFunctions
 
             If m_SortOrder = SortOrder.Ascending Then
                 If IsNumeric(string_x) And IsNumeric(string_y) Then
-                    Return Val(string_x).CompareTo(
-                        Val(string_y))
+                    Return CDbl(string_x).CompareTo(
+                        CDbl(string_y))
                 ElseIf IsDate(string_x) And IsDate(string_y) Then
                     Return CDate(string_x).CompareTo(
                         CDate(string_y))
@@ -171,8 +171,8 @@ Module mListViewFunctions
                 End If
             Else
                 If IsNumeric(string_x) And IsNumeric(string_y) Then
-                    Return Val(string_y).CompareTo(
-                        Val(string_x))
+                    Return CDbl(string_y).CompareTo(
+                        CDbl(string_x))
                 ElseIf IsDate(string_x) And IsDate(string_y) Then
                     Return CDate(string_y).CompareTo(
                     CDate(string_x))
