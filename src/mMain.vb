@@ -788,7 +788,7 @@ L0:
                                                     Dim strOnePdfWrite As String = ""
                                                     If blnMergeFolderToOnePdf Then
                                                         strOutputAttachmentDestinationFolder = fncGetFolderPath(strWorkOutPdfPath)
-                                                        strOnePdfWrite = GetFileNameWithoutExtension(strPdfDestinationSubFolder)
+                                                        strOnePdfWrite = GetFileNameWithoutExtension(If(strOnePdfName = "", strPdfDestinationSubFolder, strOnePdfName))
                                                     ElseIf blnMergeMailboxToOnePdf Then
                                                         strOutputAttachmentDestinationFolder = fncGetFolderPath(strPstOnePdfFilePath)
                                                         strOnePdfWrite = GetFileNameWithoutExtension(strPstOnePdfFilePath)
@@ -882,8 +882,8 @@ L0:
             End If
         End If
 
-        objFolder = Nothing
         mRedemption.ReleaseCOM(objFolder, True)
+        objFolder = Nothing
         objFolderItems = Nothing
 
         ' Temp files are removed here only in a folder merge; otherwise the caller clears them.
