@@ -239,10 +239,10 @@ L0:
 460:            pesEncryption.EncryptionLevel = pel
 470:            pesEncryption.Options = GemBoxEncryptionOption()
 480:        End If
-490:        pesEncryption.DocumentOpenPassword = PDFSecurity.strOpenPassword
-500:        pesEncryption.PermissionsPassword = PDFSecurity.strPermissionsPassword
+490:        pesEncryption.DocumentOpenPassword = strOpenPassWord
+500:        pesEncryption.PermissionsPassword = strPermissionsPassword
 
-510:        If PDFSecurity.strPermissionsPassword <> "" Then
+510:        If strPermissionsPassword <> "" Then
 520:            pesEncryption.Permissions = GemBoxPermission(PDFSecurity)
 530:        End If
 
@@ -321,6 +321,8 @@ L0:
 80:         lstImages.Add(Image.FromStream(bmp))
 90:     Next
 
+        tiff.Dispose()
+
 100:    Return lstImages
 
 110:    Exit Function
@@ -328,6 +330,7 @@ L0:
 L0:
 
 260:    subGlobalErrorHandler(Err.Description, Err.Number, Erl, "mPDF.GetAllPagesFromTiFF")
+        If tiff IsNot Nothing Then tiff.Dispose()
 
     End Function
 
@@ -393,6 +396,7 @@ L0:
 L0:
 
 250:    subGlobalErrorHandler(Err.Description, Err.Number, Erl, "mPDF.GetAttachments")
+        If pdfObject IsNot Nothing Then pdfObject.Close()
 
     End Function
 
@@ -1023,9 +1027,10 @@ L0:
             iERL = 140
         Catch ex As Exception
             iERL = 150
-            ' Failures are only written to debug output. Debug.Write is compiled out of Release
-            ' builds, and outPdf may not exist afterwards.
+            ' Failures are written to debug output and reported through the global handler, and
+            ' outPdf may not exist afterwards.
             Debug.Write(ex.Message)
+            subGlobalErrorHandler(ex.Message, Err.Number, iERL, "mPDF.CreateBlankPdf")
             iERL = 160
         End Try
     End Sub

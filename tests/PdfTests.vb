@@ -178,6 +178,10 @@ Public Class PdfTests
         Assert.Contains("print:yes copy:no change:no addNotes:no", strInfo)
         Assert.Contains("RC4", strInfo)
         Assert.DoesNotContain("Incorrect password", Tool("pdfinfo", "-opw perm1 """ & strFile & """"))
+        PDFSecurity.blnOpenPassword = False
+        strFile = MakePdf("s2.pdf")
+        Stamp(strFile)
+        Assert.Contains("print:yes copy:no", Tool("pdfinfo", """" & strFile & """"))
     End Sub
 
     <Fact>
