@@ -300,6 +300,8 @@ errHandler:
                                         End If
 670:
                                     End If
+                                Else
+                                    strBookmarkKeywithPageNumber = strBookmarkKey
 680:
                                 End If
 690:
@@ -309,10 +311,12 @@ errHandler:
                                 GetExistingAttachmentsFromPdf(docCombinedPDF, oPDF.pdfBookmark)
 700:
                                 ' Cloning errors are suppressed. The normal handler is restored
-                                ' only once pages came back, and again right after the loop.
+                                ' right after the clone, and again right after the loop.
+                                objPDFPages = Nothing
                                 On Error Resume Next
 710:
                                 objPDFPages = objPdfItem.Pages.Kids.AddClone(docCombinedPDF.Pages)
+                                On Error GoTo errHandler
 720:
                                 If objPDFPages IsNot Nothing Then
 730:
@@ -326,8 +330,7 @@ errHandler:
                                         Dim objTempParent As PdfOutline = Nothing
 770:
                                         ' A bookmark is built only when a name was set above. That
-                                        ' needs intAddPagesCountInBookmark to be nonzero and a
-                                        ' nonempty key.
+                                        ' needs a nonempty key.
                                         If strBookmarkKeywithPageNumber <> "" Then
 780:
                                             strBookmarkName = strBookmarkKeywithPageNumber
@@ -380,9 +383,9 @@ errHandler:
                                                                     ' The ".folder" marker is dropped and an item count
                                                                     ' is appended. For example, "Inbox.folder" with a
                                                                     ' stored count of 12 becomes "Inbox (12)". The count
-                                                                    ' is looked up by the full parent path plus "---",
+                                                                    ' is looked up by the path up to this level plus "---",
                                                                     ' and nothing is appended when no count is stored.
-                                                                    strFolderBookmarkName = Trim(Replace(strFolderBookmarkName, ".folder", "")) & GetFolderItemsCount(strBookmarkParentName & "---")
+                                                                    strFolderBookmarkName = Trim(Replace(strFolderBookmarkName, ".folder", "")) & GetFolderItemsCount(strBookmarkParentKeyTemp & "---")
 970:
                                                                 End If
 980:
@@ -505,6 +508,12 @@ errHandler:
 1450:
         Exit Function
 errHandler:
+        If docCombinedPDF IsNot Nothing Then
+            docCombinedPDF.Close()
+        End If
+        If objPdfItem IsNot Nothing Then
+            objPdfItem.Close()
+        End If
 1460:
         subGlobalErrorHandler(Err.Description & vbNewLine & strBookmarkName & vbNewLine & "outputPath=" & OnePdfFile & vbNewLine & "strTempMergedPDFPath=" & OnePdfFile, Err.Number, Erl, "mPDFMerger.CombinePdfs")
     End Function
@@ -629,6 +638,7 @@ errHandler:
 570:
                                 End If
 580:
+                                objPDFPages = Nothing
                                 On Error Resume Next
 590:
                                 objPDFPages = objPdfItem.Pages.Kids.AddClone(docPdf.Pages)
@@ -877,6 +887,7 @@ errHandler:
         ' When NeedAppearances is set, appearances are regenerated before drawing so that fields
         ' without a stored appearance can still be flattened.
         Dim forceRefresh = document.Form.NeedAppearances ' determine if we should try to generate missing appearances
+        Dim flattenedFields As New System.Collections.Generic.List(Of PdfField)
 50:
         For Each field In document.Form.Fields
 60:
@@ -890,8 +901,13 @@ errHandler:
             'draw the widget annotation
             On Error Resume Next
 100:
+            Err.Clear()
             field.Page.Content.DrawAnnotation(field)
+            If Err.Number = 0 Then flattenedFields.Add(field)
 110:
+        Next
+        For Each flattenedField In flattenedFields
+            document.Form.Fields.Remove(flattenedField)
         Next
 120:
         ' The error is cleared so the caller does not inherit a suppressed error.
@@ -1012,7 +1028,7 @@ errHandler:
 
     ''' <summary>
     ''' Every file embedded in docPdf is written to the temp subfolder and queued under the filename
-    ''' bookmark. A file with the same name in that folder is overwritten.
+    ''' bookmark. A file with the same name in that folder is kept, and the new file gets a free name.
     ''' </summary>
     Private Sub GetExistingAttachmentsFromPdf(docPdf As PdfDocument, filename As String)
 10:
@@ -1058,6 +1074,7 @@ errHandler:
                     strOutputFileName = String.Concat(fncClearEndSlash(strTempPTPP), "\", GetFileName50characters(GetValidWindowsFileName(GetFileNameWithoutExtension(embeddedFile.Name))), strExt)
 160:
                 End If
+                strOutputFileName = GetFileNamePathWithoutOverwriting(strOutputFileName)
 170:
                 Using objFileContent = seFile.OpenRead()
 180:
@@ -1292,8 +1309,9 @@ errHandler:
 100:
                 strTargetPath = GetFileNamePathWithoutOverwriting(strTargetPath)
 110:
-                ' Truncation runs after the uniqueness check.
+                ' Truncation runs after the uniqueness check, so uniqueness is checked again.
                 strTargetPath = GetTruncatedFullFilePath(strTargetPath)
+                strTargetPath = GetFileNamePathWithoutOverwriting(strTargetPath)
 120:
                 My.Computer.FileSystem.CopyFile(strAttachment, strTargetPath, True)
 130:
@@ -1359,6 +1377,7 @@ errHandler:
         If CInt(orientation) <> 0 Then
 200:
             img.RotateFlip(orientation)
+            img.RemovePropertyItem(&H112)
             Dim objRotatedImage As New MemoryStream()
             img.Save(objRotatedImage, System.Drawing.Imaging.ImageFormat.Jpeg)
             img.Dispose()
@@ -1374,6 +1393,7 @@ errHandler:
 250:
         Return blDirty
 errHandler:
+        If img IsNot Nothing Then img.Dispose()
         Err.Clear()
     End Function
 
@@ -1731,6 +1751,7 @@ errHandler:
 280:
                     End If
 290:
+                    embedFileSpecification = Nothing
                     On Error Resume Next
 300:
                     ' A failed Add is suppressed and the file is not counted as embedded.
@@ -1786,6 +1807,9 @@ errHandler:
 520:
         Exit Function
 errHandler:
+        If document IsNot Nothing Then
+            document.Close()
+        End If
 530:
         subGlobalErrorHandler(Err.Description, Err.Number, Erl, "mMain.EmbedUnsupportedFilesToPdf")
     End Function

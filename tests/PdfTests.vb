@@ -92,6 +92,10 @@ Public Class PdfTests
         Assert.Equal({"a.pdf", "b.pdf (2 Pages)"}, objInbox.Outlines.Select(Function(o) o.Title).ToArray())
         Assert.Same(doc.Pages(1), objInbox.Outlines(1).DestinationPage)
         Assert.Contains("b.pdf2", Tool("pdftotext", """" & strOut & """ -"))
+        objGlobalSettings.intAddPagesCountInBookmark = 0
+        dicPdfsList.Clear()
+        dicPdfsList.Add("b", New mPDF.cPdf With {.PdfPath = strB, .pdfBookmark = "b.pdf"})
+        Assert.Equal("b.pdf", PdfReader.Open(PerformPDFMerger(Path.Combine(strDir, "out2.pdf")), PdfDocumentOpenMode.Import).Outlines.Single().Title)
     End Sub
 
     <Fact>

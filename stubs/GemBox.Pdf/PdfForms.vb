@@ -1,7 +1,7 @@
 ' Stand-in for GemBox.Pdf.Forms (the interactive form, its fields and flattening), read from the
 ' /AcroForm dictionary through PDFsharp's object model. Flattening paints each widget's existing
 ' /AP /N appearance stream into the page as a Form XObject; appearances are not regenerated, so
-' Appearance.Refresh does nothing.
+' Appearance.Refresh does nothing. Fields.Remove takes a field and its widgets out of the document.
 Imports System.Globalization
 Imports PS = PdfSharp.Pdf
 
@@ -19,7 +19,7 @@ Namespace GemBox.Pdf.Forms
     ''' The document's interactive form; empty when the document has none.
     ''' </summary>
     Public Class PdfInteractiveForm
-        Public ReadOnly Property Fields As New List(Of PdfField)
+        Public ReadOnly Property Fields As New PdfFieldCollection
         Public ReadOnly Property NeedAppearances As Boolean
 
         Friend Sub New(document As PdfDocument)
@@ -44,6 +44,18 @@ Namespace GemBox.Pdf.Forms
                     Fields.Add(New PdfField(document, d))
                 End If
             Next
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The form's fields. Removing one takes it and its widgets out of the document.
+    ''' </summary>
+    Public Class PdfFieldCollection
+        Inherits ObjectModel.Collection(Of PdfField)
+
+        Protected Overrides Sub RemoveItem(index As Integer)
+            Me(index).Detach()
+            MyBase.RemoveItem(index)
         End Sub
     End Class
 
@@ -121,6 +133,27 @@ Namespace GemBox.Pdf.Forms
                 Return _document.Pages.FirstOrDefault(Function(p) Widgets.Any(Function(w) HasWidget(p, w)))
             End Get
         End Property
+
+        ''' <summary>
+        ''' Removes the widgets from the pages' /Annots and the field from its parent's /Kids or the
+        ''' form's /Fields.
+        ''' </summary>
+        Friend Sub Detach()
+            Dim lstWidgets = Widgets
+            For Each p In _document.Pages
+                RemoveFrom(p.Page.Elements.GetArray("/Annots"), Function(d) lstWidgets.Any(Function(w) w Is d))
+            Next
+            Dim parent = _dict.Elements.GetDictionary("/Parent")
+            Dim arrOwner = If(parent IsNot Nothing, parent.Elements.GetArray("/Kids"), _document.Doc.Internals.Catalog.Elements.GetDictionary("/AcroForm").Elements.GetArray("/Fields"))
+            RemoveFrom(arrOwner, Function(d) d Is _dict)
+        End Sub
+
+        Private Shared Sub RemoveFrom(arr As PS.PdfArray, fnMatch As Func(Of PS.PdfDictionary, Boolean))
+            If arr Is Nothing Then Exit Sub
+            For k = arr.Elements.Count - 1 To 0 Step -1
+                If fnMatch(arr.Elements.GetDictionary(k)) Then arr.Elements.RemoveAt(k)
+            Next
+        End Sub
 
         ''' <summary>
         ''' /AP /N of a widget, the /AS state's stream for a state dictionary.
