@@ -82,6 +82,8 @@ Module mPdfConversion
             'Bad TIFF:
             Return Nothing
 
+        Finally
+            If tiffImage IsNot Nothing Then tiffImage.Dispose()
         End Try
     End Function
 
