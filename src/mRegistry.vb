@@ -49,10 +49,11 @@ Public Module mRegistry
             ' The registry value kind follows the runtime type, e.g. Integer is stored as DWORD
             ' and String as a string value.
             objKey.SetValue(ValueName, Value)
+            objKey.Close()
             Err.Clear()
             blnWrite = True
         End If
-        WriteToRegistry = True
+        WriteToRegistry = blnWrite
     
         Exit Function
         
@@ -95,6 +96,7 @@ PROC_ERR:
         If Not objKey2 Is Nothing Then
             ' A DWORD comes back as its decimal text; a missing value converts to Nothing.
             strResult = objKey2.GetValue(ValueName)
+            objKey2.Close()
         End If
     
         Return strResult
@@ -137,6 +139,7 @@ PROC_ERR:
         
         objKey2 = objKey1.OpenSubKey(Key) ' Does NOT uses path format (though the entire subkey value CAN use path format separated by forward slashes)
         If Not objKey2 Is Nothing Then
+            objKey2.Close()
             Return True
         Else
             Return False
