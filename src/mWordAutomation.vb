@@ -290,7 +290,7 @@ Public Module mWordAutomation
 1110:                           objPageSetup.BottomMargin = CONST_POINTS_MARGIN
 1120:                           objPageSetup.PageHeight = dblRequiredWidth
 
-                            ElseIf PDFPageSize <= CONST_POINTS_MAX_WIDTH Then
+                            ElseIf PDFPageSize <= CONST_POINTS_MAX_HEIGHT Then
 1140:                           objPageSetup.TopMargin = CONST_POINTS_MARGIN_HALF
 1150:                           objPageSetup.BottomMargin = CONST_POINTS_MARGIN_HALF
 1160:                           objPageSetup.PageHeight = PDFPageSize
@@ -350,7 +350,7 @@ Public Module mWordAutomation
 
 1580:                   On Error Resume Next
 1590:                   objDocument.SaveAs(strSavedFilePath, typExportToFile.wdFormatPDF)
-                        Err.Clear() 'added inn drive - leave it in this one as it could have saved partially as if something has gone wrong it will jump to next part
+                        If My.Computer.FileSystem.FileExists(strSavedFilePath) Then Err.Clear() 'added inn drive - leave it in this one as it could have saved partially as if something has gone wrong it will jump to next part
                     End If
 
 1640:               If Not My.Computer.FileSystem.FileExists(strSavedFilePath) Then
@@ -389,10 +389,11 @@ Public Module mWordAutomation
 1820:                           strFileNameSave = Left(strFileNameSave, 8)
                             End If
 
-1840:                       If strFileNameSave <> "" Then
+1840:                       If strFileNameSave <> "" And strFileNameSave <> fncGetFileName(strOutputFile) Then
 1850:                           strOutputFile = fncClearEndSlash(strDirectorySave) & "\" & strFileNameSave
                             Else
-                                ' An empty file name ends the loop without another save attempt.
+                                ' An empty file name, or one that is not cut, ends the loop without
+                                ' another save attempt.
                                 ' strSavedFilePath keeps the path that failed.
                                 Exit Do
                             End If
