@@ -1,5 +1,6 @@
 ' Designer code for the settings window: it creates and lays out the controls declared in
-' fSettings.designer.vb, fSettings.2.Designer.vb and fSettings.3.Designer.vb. The tab pages are
+' fSettings.designer.vb, fSettings.NamingAndPageSetupControls.Designer.vb and
+' fSettings.PdfAndListOptionControls.Designer.vb. The tab pages are
 ' added in the order the callers rely on: subShowSettings(3/4/5) opens Watermark, Security and
 ' Bates. No resources are read here.
 Partial Class fSettings
