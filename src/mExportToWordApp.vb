@@ -801,7 +801,7 @@ L0:
         ElseIf IsSupportedSourceFileFormat(strFileName) Then
             If IsPdfFile(strFileName) = False Then
                 If IsGemBoxDocumentDocs(strFileName) Then
-                    'Pst2Pdf Issue 29473- GemBox support document format .epub
+                    'GemBox supports the document format .epub
                     DestinationFile = GemBoxDocumentToPdf(strSourceFile, DestinationFile, strFileName)
 
                 ElseIf IsWordDocs(strFileName) Then
@@ -905,7 +905,7 @@ L0:
 
                 End If
             Else
-                'Pst2Pdf Issue 28872-  Make single image pdf files match email pdf file conversion-done
+                'Single image pdf files match the email pdf file conversion
                 If IsGDIPlusSupportedImageFormat(strImagePath) Then
 
                     ' If direct conversion fails, the image is re-encoded to PNG and converted

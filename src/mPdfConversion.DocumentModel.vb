@@ -42,7 +42,7 @@ ERRORHANDLER:
     End Function
 
     ''' <summary>
-    ''' Puts one image on a page laid out like the email PDF (Issue 28872): the image is written
+    ''' Puts one image on a page laid out like the email PDF: the image is written
     ''' into a temp HTML page and converted through HtmlFileToPdf, so the page setup, margins,
     ''' picture shrink and title match. The paper size and orientation come from the settings that
     ''' LoadBody reads, which are the values the caller passes. True when the PDF was written.
