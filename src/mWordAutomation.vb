@@ -206,12 +206,10 @@ Public Module mWordAutomation
 
 660:    Dim blnIsTypeDoc As Boolean = False
 
-        ' dblRequiredHeight is computed from the width and sets PageWidth; dblRequiredWidth is
-        ' computed from the height and sets PageHeight.
-        Dim dblRequiredHeight As Single
         Dim dblRequiredWidth As Single
+        Dim dblRequiredHeight As Single
         Dim dblActualRequiredWidth As Single
-        Dim PDFPageSize As Single
+        Dim dblActualRequiredHeight As Single
 
 670:    Dim strFileExt As String = ""
 
@@ -243,15 +241,15 @@ Public Module mWordAutomation
 830:                If (IntPageWidth <> 0) And (intPageHeight <> 0) Then
 840:                    For Each objSection As Object In objSections
 
-850:                        dblRequiredHeight = CSng(((IntPageWidth * 0.75) + 72 + 72))
-860:                        dblRequiredWidth = CSng(((intPageHeight * 0.75) + 72 + 72))
+850:                        dblRequiredWidth = CSng(((IntPageWidth * 0.75) + 72 + 72))
+860:                        dblRequiredHeight = CSng(((intPageHeight * 0.75) + 72 + 72))
 
-870:                        If dblRequiredWidth < 300 Then
-880:                            dblRequiredWidth = 300
+870:                        If dblRequiredHeight < 300 Then
+880:                            dblRequiredHeight = 300
                             End If
 
-900:                        If dblRequiredHeight < 300 Then
-910:                            dblRequiredHeight = 300
+900:                        If dblRequiredWidth < 300 Then
+910:                            dblRequiredWidth = 300
                             End If
 
 930:                        objPageSetup = objSection.PageSetup
@@ -263,13 +261,13 @@ Public Module mWordAutomation
                             ' two margins exceeds CONST_POINTS_MAX_HEIGHT. Example: height 1200
                             ' gives 1044 with two margins, which is over 1008, so 972 is used with
                             ' 36 pt margins.
-                            PDFPageSize = CSng(((intPageHeight * 0.75) + 72))
+                            dblActualRequiredHeight = CSng(((intPageHeight * 0.75) + 72))
 
-960:                        If dblRequiredHeight <= CONST_POINTS_MAX_WIDTH Then
+960:                        If dblRequiredWidth <= CONST_POINTS_MAX_WIDTH Then
 
 970:                            objPageSetup.LeftMargin = CONST_POINTS_MARGIN
 980:                            objPageSetup.RightMargin = CONST_POINTS_MARGIN
-990:                            objPageSetup.PageWidth = dblRequiredHeight
+990:                            objPageSetup.PageWidth = dblRequiredWidth
 
                             ElseIf dblActualRequiredWidth <= CONST_POINTS_MAX_WIDTH Then
 
@@ -285,15 +283,15 @@ Public Module mWordAutomation
 
                             End If
 
-1090:                       If dblRequiredWidth <= CONST_POINTS_MAX_HEIGHT Then
+1090:                       If dblRequiredHeight <= CONST_POINTS_MAX_HEIGHT Then
 1100:                           objPageSetup.TopMargin = CONST_POINTS_MARGIN
 1110:                           objPageSetup.BottomMargin = CONST_POINTS_MARGIN
-1120:                           objPageSetup.PageHeight = dblRequiredWidth
+1120:                           objPageSetup.PageHeight = dblRequiredHeight
 
-                            ElseIf PDFPageSize <= CONST_POINTS_MAX_HEIGHT Then
+                            ElseIf dblActualRequiredHeight <= CONST_POINTS_MAX_HEIGHT Then
 1140:                           objPageSetup.TopMargin = CONST_POINTS_MARGIN_HALF
 1150:                           objPageSetup.BottomMargin = CONST_POINTS_MARGIN_HALF
-1160:                           objPageSetup.PageHeight = PDFPageSize
+1160:                           objPageSetup.PageHeight = dblActualRequiredHeight
 
                             Else
 
