@@ -642,9 +642,9 @@ L0:
                             End If
 
                             ' Attachment work is flagged only when the source file was written and
-                            ' intAttachmentType is nonzero.
+                            ' intAttachmentType is not None.
                             If My.Computer.FileSystem.FileExists(strSourceMessageFile) Then
-                                If intAttachmentType <> 0 Then
+                                If intAttachmentType <> enPDFExportMode.None Then
                                     bolAttachmentConversionToPDFRequired = True
                                 Else
                                     bolAttachmentConversionToPDFRequired = False
@@ -1055,7 +1055,7 @@ L2:
                         End If
 
                         If My.Computer.FileSystem.FileExists(strSourceMessageFile) Then
-                            If intAttachmentType <> 0 Then
+                            If intAttachmentType <> enPDFExportMode.None Then
                                 bolAttachmentConversionToPDFRequired = True
                             Else
                                 bolAttachmentConversionToPDFRequired = False
@@ -1545,7 +1545,7 @@ L0:
                             End If
 
                             If My.Computer.FileSystem.FileExists(strSourceMessageFile) Then
-                                If intAttachmentType <> 0 Then
+                                If intAttachmentType <> enPDFExportMode.None Then
                                     bolAttachmentConversionToPDFRequired = True
                                 Else
                                     bolAttachmentConversionToPDFRequired = False
