@@ -2,12 +2,13 @@
 ' Hands on to: RDOMail (subject, sender, body, attachments) and the .msg's own MAPI properties as
 ' MsgReader reads them: Start and End (PidLidAppointmentStartWhole/EndWhole, UTC, given in local
 ' time), Duration in minutes (PidLidAppointmentDuration, else End - Start), Location, BusyStatus,
-' IsRecurring (PidLidRecurring) and RecurrenceState, MeetingStatus (the meeting, received and canceled bits of
-' PidLidAppointmentStateFlags, which are Outlook's OlMeetingStatus values), RequiredAttendees and
-' OptionalAttendees (PidLidToAttendeesString/CcAttendeesString, else the To and Cc recipients),
-' Resources (the Bcc, resource and room recipients), Organizer (the sent-representing name, else
-' the sender). Only the members that the program's appointment naming fields read are here.
-' SaveAs olHTML's header block: Subject, Location, Start, End, Organizer, attendees, Attachments.
+' IsRecurring (PidLidRecurring) and RecurrenceState, MeetingStatus (the meeting, received and
+' canceled bits of PidLidAppointmentStateFlags, which are Outlook's OlMeetingStatus values),
+' RequiredAttendees and OptionalAttendees (PidLidToAttendeesString/CcAttendeesString, else the To
+' and Cc recipients), Resources (the Bcc, resource and room recipients), Organizer (the
+' sent-representing name, else the sender). Only the members that the program's appointment naming
+' fields read are here. SaveAs olHTML's header block: Subject, Location, Start, End, Organizer, attendees,
+' Attachments.
 Namespace Redemption
     ''' <summary>
     ''' An appointment or meeting item of a stand-in store.

@@ -1,12 +1,12 @@
 ' Stand-in for: Redemption RDOTaskItem (a task of a MAPI store).
 ' Hands on to: RDOMail (subject, sender, body, attachments) and the .msg's own MAPI properties as
-' MsgReader reads them (MS-OXOTASK named properties): StartDate, DueDate and DateCompleted (held
-' as local time, given as they are), Complete, Status (OlTaskStatus), Owner, ActualWork and
-' TotalWork (minutes), PercentComplete, ResponseState, IsRecurring (PidLidTaskFRecurring, else
-' PidLidRecurring), Role, TeamTask, Delegator (PidLidTaskAssigner), DelegationState (PidLidTaskAcceptanceState), Ownership,
-' ContactNames (PidLidContacts). Only the members that the program's task naming fields read are
-' here. SaveAs olHTML's header block: Subject, Start date, Due date, Status, % Complete, Owner,
-' Attachments.
+' MsgReader reads them (MS-OXOTASK named properties): StartDate, DueDate and DateCompleted (held as
+' local time, given as they are), Complete, Status (OlTaskStatus), Owner, ActualWork and TotalWork
+' (minutes), PercentComplete, IsRecurring (PidLidTaskFRecurring, else PidLidRecurring), Role,
+' TeamTask, Delegator (PidLidTaskAssigner), DelegationState and ResponseState (both
+' PidLidTaskAcceptanceState), Ownership, ContactNames (PidLidContacts). Only the members that the
+' program's task naming fields read are here. SaveAs olHTML's header block: Subject, Start date, Due
+' date, Status, % Complete, Owner, Attachments.
 Namespace Redemption
     ''' <summary>
     ''' A task of a stand-in store.
@@ -56,10 +56,10 @@ Namespace Redemption
             End Get
         End Property
 
-        ''' <summary>0 simple, 1 assigned, 2 accepted, 3 declined (PidLidTaskAcceptanceState).</summary>
+        ''' <summary>0 simple, 1 assigned, 2 accepted, 3 declined: the acceptance state.</summary>
         Public ReadOnly Property ResponseState As Integer
             Get
-                Return CInt(Props.Number("812A"))
+                Return DelegationState
             End Get
         End Property
 
@@ -129,7 +129,7 @@ Namespace Redemption
             Dim arrStatus = {"Not Started", "In Progress", "Completed", "Waiting on someone else", "Deferred"}
             Return {{"Subject", Subject}, {"Start date", Shown(StartDate, "D")}, {"Due date", Shown(DueDate, "D")},
                     {"Status", If(Props.Has("8101") AndAlso Status >= 0 AndAlso Status < arrStatus.Length, arrStatus(Status), "")},
-                    {"% Complete", If(Props.Has("8102"), CInt(Props.Number("8102") * 100) & "%", "")}, {"Owner", Owner}}
+                    {"% Complete", If(Props.Has("8102"), PercentComplete & "%", "")}, {"Owner", Owner}}
         End Function
     End Class
 End Namespace
