@@ -121,9 +121,9 @@ L0:
 70:     Call subGlobalErrorHandler(Err.Description, Err.Number, Erl, "mBestFitImage.ConvertToPNG_Stream")
     End Function
     ''' <summary>
-    ''' Height is fitted first, and only an image wider than TargetWidth is resized. With 907 by
-    ''' 604, an 1200x800 image becomes 604x403. A 700x2000 image becomes 317x907, and a 500x3000
-    ''' image keeps its size.
+    ''' Height is fitted first, and only an image wider than TargetWidth or higher than TargetHeight
+    ''' is resized. With 907 by 604, an 1200x800 image becomes 604x403. A 700x2000 image becomes
+    ''' 317x907, and a 500x3000 image becomes 151x907.
     ''' </summary>
     Public Function ScaleImage(OldImage As Image, TargetHeight As Integer, TargetWidth As Integer) As Image
 10:     On Error GoTo L0
@@ -134,7 +134,7 @@ L0:
 60:             NewWidth = CInt(TargetWidth)
 70:             NewHeight = CInt((NewWidth / OldImage.Width) * OldImage.Height)
 80:         End If
-90:     Else
+90:     ElseIf OldImage.Height <= TargetHeight Then
 100:        NewWidth = CInt(OldImage.Width)
 110:        NewHeight = CInt(OldImage.Height)
 120:    End If
